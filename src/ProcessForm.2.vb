@@ -24,6 +24,25 @@ Partial Public Class ProcessForm
         ButtonProcessClose.PerformClick()
     End Sub
 
+    ''' <summary>
+    ''' Builds the menu layer of Workspace\interface, then mirrors the interface to the export
+    ''' folder; SyncInterface reports the progress and the Cancel button.
+    ''' </summary>
+    Private Sub bgwExport_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bgwExport.DoWork
+        Dim InterfaceFolder As New DirectoryInfo(My.Settings.Workspace & "\interface")
+
+        ExportError = False
+        ExportErrorText = ""
+        Position = 0
+        Try
+            CreateMenus()
+            SyncInterface(InterfaceFolder, New DirectoryInfo(My.Settings.ExportPath), CountDirs(InterfaceFolder), e)
+        Catch ex As Exception
+            ExportError = True
+            ExportErrorText = ex.Message
+        End Try
+    End Sub
+
     Private Sub GetMovie()
         Dim MyAttributes As XmlAttributeCollection
         Dim Quality, RemoteFileName, PosterFolder As String

@@ -377,4 +377,179 @@ Partial Public Class ProcessForm
         BackgroundBitmap.Dispose()
         BackgroundGraphics.Dispose()
     End Sub
+
+    ''' <summary>
+    ''' Builds the menu layer of Workspace\interface above the pages that processing writes, from
+    ''' the settings, shortcuts and groups that Setup saves. The parts rebuilt here are emptied
+    ''' first, so a removed movie, saga or selection goes with them. The code names no folder for
+    ''' the recent movies and the selections: the plainest reading of the Categories flags
+    ''' (character 1, Recent, comes before 00\03 to 00\11) gives them 00\02, and the selections take
+    ''' the 00\01 left over.
+    ''' </summary>
+    Private Sub CreateMenus()
+        Dim Root As String = My.Settings.Workspace & "\interface"
+        Dim Background As String = CurrentTemplate.Xml.SelectSingleNode("//template/movie").Attributes.GetNamedItem("background").Value
+        Dim Extension As String = If(My.Settings.UseAAI, ".aai", ".jpg")
+        Dim Pages As New Dictionary(Of String, XmlNode)
+        Dim Processed As New List(Of XmlNode)
+        Dim Members As List(Of XmlNode)
+        Dim Menu As String = ""
+        Dim Groups As String
+        Dim Folder, Letter, Name As String
+        Dim Count, GroupCount As Integer
+        Dim Shortcuts As New XmlDocument
+
+        For Each Folder In {"00\00", "00\01", "00\02", "00\03", "00\98"}
+            If Directory.Exists(Root & "\" & Folder) Then Directory.Delete(Root & "\" & Folder, True)
+        Next
+
+        ' Only the movies with a page in 00\99 are listed, in the order of their sort titles.
+        For Each Item As XmlNode In Medias
+            If Item.SelectSingleNode("//item/type").InnerText = MediaType.Movie AndAlso Directory.Exists(Root & "\00\99\" & Item.SelectSingleNode("//item/filename").InnerText) Then
+                Processed.Add(Item)
+                Pages.Add(Item.SelectSingleNode("//item/filename").InnerText, Item)
+            End If
+        Next
+        Processed = Processed.OrderBy(Function(Item) Item.SelectSingleNode("//info/sort_title").InnerText).ToList()
+        Dim Listed = Function(Group As XmlNode) Group.SelectNodes("movie").Cast(Of XmlNode).Where(Function(Movie) Pages.ContainsKey(Movie.InnerText)).Select(Function(Movie) Pages(Movie.InnerText)).ToList()
+
+        Directory.CreateDirectory(Root & "\00\00")
+        CreateMenuBackground(Background, CurrentTemplate.Xml.SelectSingleNode("//template/menu/index"), Root & "\00\00")
+
+        If My.Settings.Categories.Substring(0, 1) = "1" Then
+            Members = Processed.FindAll(Function(Item) IsDate(Item.SelectSingleNode("//item/date").InnerText) AndAlso CDate(Item.SelectSingleNode("//item/date").InnerText) >= Date.Today.AddDays(-Val(My.Settings.LastDays)))
+            ' RecentSorting 0 puts the newest first; 1 keeps the title order.
+            If My.Settings.RecentSorting = 0 Then Members = Members.OrderByDescending(Function(Item) CDate(Item.SelectSingleNode("//item/date").InnerText)).ToList()
+            If Members.Count > 0 Then
+                CreateMovieList(Root & "\00\02", "../00/background.aai", "..", Members)
+                Menu &= MenuItem(Count, GetString("42"), "02")
+            End If
+        End If
+
+        For i As Integer = 2 To My.Settings.Categories.Length
+            Folder = Root & "\00\" & Format(i + 1, "00")
+            If My.Settings.Categories.Substring(i - 1, 1) = "1" Then
+                If i = 2 Then
+                    For Each Item As XmlNode In Processed
+                        ' A title that does not start with a letter from A to Z goes under "0-9".
+                        Letter = UCase(Item.SelectSingleNode("//info/sort_title").InnerText.Substring(0, 1))
+                        If Letter < "A" Or Letter > "Z" Then Letter = "0-9"
+                        CreateIndexItem(Item.SelectSingleNode("//item/filename").InnerText, Item.SelectSingleNode("//info/sort_title").InnerText, Letter, "00\03")
+                    Next
+                End If
+                If Directory.Exists(Folder) Then
+                    If i = 2 Then CreateAlphabet(Folder)
+                    If i = 4 Or i = 5 Then
+                        CreateAlphabet(Folder)
+                        CreateMenuBackground(Background, CurrentTemplate.Xml.SelectSingleNode("//template/menu/index/" & If(i = 4, "actors", "directors")), Folder)
+                        ' The letter pages below take the same picture as background2.
+                        File.Copy(Folder & "\background" & Extension, Folder & "\background2" & Extension, True)
+                        CreateDF(Folder, MenuSettings("background.aai", "icon_sel.aai"))
+                    Else
+                        CreateDF(Folder, MenuSettings("../00/background.aai", "icon_sel.aai"))
+                    End If
+                    Menu &= MenuItem(Count, GetString(41 + i), Format(i + 1, "00"))
+                End If
+            End If
+        Next
+
+        ' Sagas in the order of their sort names, each a page of its movies in member order over the
+        ' saga background, with the icon of the saga's poster movie.
+        Groups = ""
+        GroupCount = 0
+        For Each Saga As XmlNode In XmlGroups.SelectNodes("//sagas/saga").Cast(Of XmlNode).OrderBy(Function(Group) Group.SelectSingleNode("sort_name").InnerText)
+            Members = Listed(Saga)
+            If Members.Count > 0 Then
+                Name = Saga.SelectSingleNode("name").InnerText
+                CreateMovieList(Root & "\00\98\" & Name, "background.aai", "../..", Members)
+                CreateSagaBackground(Saga)
+                Groups &= MenuItem(GroupCount, Name, Name) & "|item." & GroupCount - 1 & ".icon_path=../99/" & Saga.SelectSingleNode("poster").InnerText & "/icon.aai|item." & GroupCount - 1 & ".icon_sel_path=../99/" & Saga.SelectSingleNode("poster").InnerText & "/icon.aai"
+            End If
+        Next
+        If GroupCount > 0 Then
+            CreateDF(Root & "\00\98", MenuSettings("../00/background.aai", "icon.aai") & Groups)
+            Menu &= MenuItem(Count, GetString("185"), "98")
+        End If
+
+        Groups = ""
+        GroupCount = 0
+        For Each Selection As XmlNode In XmlGroups.SelectNodes("//selections/selection[@enabled='yes']")
+            Members = Listed(Selection)
+            If Members.Count > 0 Then
+                Name = Selection.SelectSingleNode("name").InnerText
+                CreateMovieList(Root & "\00\01\" & Name, "../../00/background.aai", "../..", Members)
+                Groups &= MenuItem(GroupCount, Name, Name)
+            End If
+        Next
+        If GroupCount > 0 Then
+            CreateDF(Root & "\00\01", MenuSettings("../00/background.aai", "") & Groups)
+            Menu &= MenuItem(Count, GetString("59"), "01")
+        End If
+        CreateDF(Root & "\00", MenuSettings("00/background.aai", "") & Menu)
+
+        ' The main menu: the movies, the TV shows (a page of the shows' folders with their icons) and
+        ' the shortcuts, 0 to a selection, 1 to a genre, 2 to a path of the player's own.
+        Count = 0
+        Menu = MenuItem(Count, GetString("63"), "00")
+        If Directory.Exists(Root & "\01") Then
+            CreateMenuBackground(CurrentTemplate.Xml.SelectSingleNode("//template/tv").Attributes.GetNamedItem("background").Value, CurrentTemplate.Xml.SelectSingleNode("//template/tv"), Root & "\01")
+            CreateDF(Root & "\01", MenuSettings("background.aai", "icon.aai"))
+            Menu &= MenuItem(Count, GetString("64"), "01")
+        End If
+        Try
+            Shortcuts.Load(My.Settings.Workspace & "\shortcuts.xml")
+            For Each Shortcut As XmlNode In Shortcuts.SelectNodes("//shortcut")
+                Select Case Shortcut.Attributes.GetNamedItem("type").Value
+                    Case "0"
+                        Folder = "00/01/" & Shortcut.InnerText
+                    Case "1"
+                        Folder = "00/04/" & Shortcut.InnerText
+                    Case Else
+                        Folder = Shortcut.Attributes.GetNamedItem("path").Value
+                End Select
+                ' A shortcut to a selection or genre that has no page is left out.
+                If Not Folder.StartsWith("00/") OrElse Directory.Exists(Root & "\" & Folder.Replace("/", "\")) Then Menu &= MenuItem(Count, Shortcut.InnerText, Folder)
+            Next
+        Catch ex As Exception
+        End Try
+        CreateDF(Root, MenuSettings("00/00/background.aai", "") & Menu)
+    End Sub
+
+    ''' <summary>
+    ''' A page listing movies in the form of the index pages (CreateIndexItem); Up leads from the
+    ''' page to interface\00.
+    ''' </summary>
+    Private Sub CreateMovieList(ByVal Path As String, ByVal Background As String, ByVal Up As String, ByVal Movies As List(Of XmlNode))
+        Dim IconView As XmlNode = CurrentTemplate.Xml.SelectSingleNode("//template/movie/iconview")
+        Dim Content As String = MenuSettings(Background, "icon.aai")
+        Dim Movie As String
+
+        Content &= "|num_cols=" & IconView.SelectSingleNode("area/columns").InnerText & "|num_rows=" & IconView.SelectSingleNode("area/rows").InnerText
+        For Each Setting As String In {"x", "y", "width", "height"}
+            Content &= "|content_box_" & Setting & "=" & IconView.SelectSingleNode("area").Attributes.GetNamedItem(Setting).Value
+        Next
+        Content &= "|icon_selection_box_width=" & IconView.SelectSingleNode("icon").Attributes.GetNamedItem("width").Value & "|icon_selection_box_height=" & IconView.SelectSingleNode("icon").Attributes.GetNamedItem("height").Value
+        For i As Integer = 0 To Movies.Count - 1
+            Movie = Up & "/99/" & Movies(i).SelectSingleNode("//item/filename").InnerText
+            Content &= "|item." & i & ".caption=" & Movies(i).SelectSingleNode("//info/sort_title").InnerText & "|item." & i & ".media_action=browse|item." & i & ".media_url=" & Movie & "|item." & i & ".icon_path=" & Movie & "/icon.aai|item." & i & ".icon_sel_path=" & Movie & "/icon.aai|item." & i & ".icon_scale_factor=" & IconView.SelectSingleNode("icon").Attributes.GetNamedItem("scale").Value & "|item." & i & ".icon_sel_scale_factor=1|item." & i & ".icon_valign=center"
+        Next
+        Directory.CreateDirectory(Path)
+        CreateDF(Path, Content)
+    End Sub
+
+    ''' <summary>
+    ''' The settings of a menu page as the index pages write them: an icon view when SelectedIcon is
+    ''' given, a list of captions when it is empty. Setup's SelectionBox and Scrollbar show or hide
+    ''' the icon selection box and the scrollbar.
+    ''' </summary>
+    Private Function MenuSettings(ByVal Background As String, ByVal SelectedIcon As String) As String
+        Return "background_order=before_all|background_path=" & Background & If(SelectedIcon = "", "|use_icon_view=no|paint_captions=yes", "|use_icon_view=yes|icon_path=icon.aai|icon_sel_path=" & SelectedIcon & "|icon_valign=center|paint_captions=no") & _
+            "|paint_help_line=no|paint_path_box=no|paint_content_box_background=no|paint_icon_selection_box=" & If(My.Settings.SelectionBox, "yes", "no") & "|paint_scrollbar=" & If(My.Settings.Scrollbar, "yes", "no") & "|system_files=*.aai,*.jpg"
+    End Function
+
+    ''' <summary>An entry of a menu page, numbered by Count, which it moves on.</summary>
+    Private Function MenuItem(ByRef Count As Integer, ByVal Caption As String, ByVal Url As String) As String
+        Count += 1
+        Return "|item." & Count - 1 & ".caption=" & Caption & "|item." & Count - 1 & ".media_action=browse|item." & Count - 1 & ".media_url=" & Url
+    End Function
 End Class

@@ -170,7 +170,10 @@ Partial Public Class ProcessForm
             Position += 1
 
         Catch ex As Exception
-            ' sort d'une erreur au moment de répliquer l'interface sur le support amovible
+            ' sort d'une erreur au moment de répliquer l'interface sur le support amovible, and
+            ' the export reports it when it ends.
+            ExportError = True
+            ExportErrorText = ex.Message
         End Try
 
 
