@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ''' <summary>The Export button: the menu layer of the interface, mirrored to the export folder.</summary>
 Public Class ExportTests
 
@@ -77,11 +75,7 @@ Public Class ExportTests
         Dim message As String = ""
         RunProgram(
             Sub(form)
-                WhenReady(Of Form)(Function(box) box.GetType().Name = "MessageBoxForm",
-                    Sub(box)
-                        message = box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box)
-                        box.Close()
-                    End Sub)
+                WhenMessage(Sub(text) message = text)
                 form.SplitButtonExport.PerformClick()
             End Sub)
         Assert.StartsWith("Export failed !", message)

@@ -22,4 +22,56 @@ Public Class FilterTests
             End Sub)
     End Sub
 
+    ''' <summary>The listed items' names, in order of name.</summary>
+    Private Function Listed(ByVal form As MainForm) As String()
+        Return form.ListViewMedias.Items.Cast(Of ListViewItem).Select(Function(item) item.Text).OrderBy(Function(name) name).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub EachFilterListsItsItemsStaysOnAfterARefreshAndInverts()
+        NewLibrary(0, "Harbour Lights", "The Glass Orchard", "Copper Sky")
+        File.WriteAllText(Path.Combine(My.Settings.Workspace, "groups.xml"),
+            "<?xml version=""1.0"" encoding=""utf-8""?><groups><sagas><saga><name>Harbours</name><sort_name>Harbours</sort_name>" &
+            "<poster>Harbour Lights</poster><fanart>Harbour Lights</fanart><movie>Harbour Lights</movie></saga></sagas>" &
+            "<selections><selection enabled=""yes""><name>Evenings</name><movie>The Glass Orchard</movie></selection></selections></groups>")
+        RunProgram(
+            Sub(form)
+                SelectItems(form)
+                Assert.Empty(ProcessSelected(form))
+                SelectItems(form, "Copper Sky")
+                form.ItemToggleCheckState.PerformClick()
+                form.ItemChecked.PerformClick()
+                Assert.Equal({"Copper Sky"}, Listed(form))
+                form.ItemNotChecked.PerformClick()
+                Assert.Equal({"Harbour Lights", "The Glass Orchard"}, Listed(form))
+                form.CheckBoxInvertFilter.Checked = True
+                Assert.Equal({"Copper Sky"}, Listed(form))
+                form.CheckBoxInvertFilter.Checked = False
+
+                ' The genre, selection and group filters, each picked from the status menu.
+                form.MenuStatus.Show(form, Point.Empty)
+                form.ItemGenreList.ShowDropDown()
+                form.MenuGenres.Items.Cast(Of ToolStripItem).First(Function(item) item.Text = "Drama").PerformClick()
+                Dim filters As New List(Of String)
+                filters.Add(String.Join(", ", Listed(form)))
+                form.MenuStatus.Show(form, Point.Empty)
+                GetType(MainForm).GetMethod("Selection_MouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {New ToolStripMenuItem("Evenings"), New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})
+                form.MenuStatus.Close()
+                form.SplitButtonRefresh.PerformClick()
+                WaitFor(form.bgwScanMedias)
+                Assert.Equal("6", My.Settings.Status)
+                filters.Add(String.Join(", ", Listed(form)))
+                form.CheckBoxInvertFilter.Checked = True
+                filters.Add(String.Join(", ", Listed(form)))
+                form.CheckBoxInvertFilter.Checked = False
+                form.ItemAllSagas.PerformClick()
+                filters.Add(String.Join(", ", Listed(form)))
+                form.ItemAllSelections.PerformClick()
+                form.SplitButtonRefresh.PerformClick()
+                WaitFor(form.bgwScanMedias)
+                filters.Add(String.Join(", ", Listed(form)))
+                Assert.Equal({"Harbour Lights, The Glass Orchard", "The Glass Orchard", "Copper Sky, Harbour Lights", "Harbour Lights", "The Glass Orchard"}, filters)
+            End Sub)
+    End Sub
+
 End Class

@@ -164,4 +164,16 @@ Friend Module Media
         form.ItemProcessChange.PerformClick()
     End Sub
 
+    ''' <summary>
+    ''' Reads the next message box's text, then closes it with the answer;
+    ''' Mono shows a message box as a form of its own.
+    ''' </summary>
+    Public Sub WhenMessage(ByVal read As Action(Of String), Optional ByVal answer As DialogResult = DialogResult.OK)
+        WhenReady(Of Form)(Function(box) box.GetType().Name = "MessageBoxForm",
+            Sub(box)
+                read(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+                box.DialogResult = answer
+            End Sub)
+    End Sub
+
 End Module
