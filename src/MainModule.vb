@@ -977,6 +977,8 @@ Module MainModule
         End If
 
         Dim File As New StreamWriter(Path & "\dune_folder.txt", False, System.Text.Encoding.UTF8)
+        ' Lines end in CRLF, as on Windows, where the index readers split them; Mono writes LF.
+        File.NewLine = vbCrLf
         File.WriteLine("*** NE PAS SUPPRIMER OU MODIFIER CETTE LIGNE - DO NOT DELETE OR MODIFY THIS LINE ***")
         For Each tContent As String In Split(Content, "|")
             File.WriteLine(tContent)
