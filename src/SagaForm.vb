@@ -10,9 +10,9 @@ Public Class SagaForm
         ' The image comes from the member's folder under data, and Tag keeps only the member name,
         ' which is what gets saved. For example, Workspace C:\ws and poster Alien give
         ' C:\ws\data\Alien\poster.jpg.
-        PictureBoxPoster.ImageLocation = NativePath(My.Settings.Workspace & "\data\" & Saga.SelectSingleNode("poster").InnerText & "\poster.jpg")
+        PictureBoxPoster.ImageLocation = My.Settings.Workspace & "\data\" & Saga.SelectSingleNode("poster").InnerText & "\poster.jpg"
         PictureBoxPoster.Tag = Saga.SelectSingleNode("poster").InnerText
-        PictureBoxFanart.ImageLocation = NativePath(My.Settings.Workspace & "\data\" & Saga.SelectSingleNode("fanart").InnerText & "\fanart.jpg")
+        PictureBoxFanart.ImageLocation = My.Settings.Workspace & "\data\" & Saga.SelectSingleNode("fanart").InnerText & "\fanart.jpg"
         PictureBoxFanart.Tag = Saga.SelectSingleNode("fanart").InnerText
         For Each Movie In Saga.SelectNodes("movie")
             ListBoxMembers.Items.Add(Movie.InnerText)
@@ -139,7 +139,7 @@ Public Class SagaForm
                     ' empty Tag.
                     If PictureBoxPoster.Tag = movie2 Then
                         Try
-                            PictureBoxPoster.ImageLocation = NativePath(My.Settings.Workspace & "\data\" & ListBoxMembers.Items(0) & "\poster.jpg")
+                            PictureBoxPoster.ImageLocation = My.Settings.Workspace & "\data\" & ListBoxMembers.Items(0) & "\poster.jpg"
                             PictureBoxPoster.Tag = ListBoxMembers.Items(0)
                         Catch Exx As Exception
                             PictureBoxPoster.ImageLocation = Nothing
@@ -148,7 +148,7 @@ Public Class SagaForm
                     End If
                     If PictureBoxFanart.Tag = movie2 Then
                         Try
-                            PictureBoxFanart.ImageLocation = NativePath(My.Settings.Workspace & "\data\" & ListBoxMembers.Items(0) & "\fanart.jpg")
+                            PictureBoxFanart.ImageLocation = My.Settings.Workspace & "\data\" & ListBoxMembers.Items(0) & "\fanart.jpg"
                             PictureBoxFanart.Tag = ListBoxMembers.Items(0)
                         Catch Exx As Exception
                             PictureBoxFanart.ImageLocation = Nothing
@@ -178,11 +178,11 @@ Public Class SagaForm
         For Each X In ListBoxMembers.Items
             If PictureBoxPoster.Tag = X Then
                 Try
-                    PictureBoxPoster.ImageLocation = NativePath(My.Settings.Workspace & "\data\" & ListBoxMembers.Items(id + 1) & "\poster.jpg")
+                    PictureBoxPoster.ImageLocation = My.Settings.Workspace & "\data\" & ListBoxMembers.Items(id + 1) & "\poster.jpg"
                     PictureBoxPoster.Tag = ListBoxMembers.Items(id + 1)
                     Exit For
                 Catch ex As Exception
-                    PictureBoxPoster.ImageLocation = NativePath(My.Settings.Workspace & "\data\" & ListBoxMembers.Items(0) & "\poster.jpg")
+                    PictureBoxPoster.ImageLocation = My.Settings.Workspace & "\data\" & ListBoxMembers.Items(0) & "\poster.jpg"
                     PictureBoxPoster.Tag = ListBoxMembers.Items(0)
                     Exit For
                 End Try
@@ -203,11 +203,11 @@ Public Class SagaForm
         For Each X In ListBoxMembers.Items
             If PictureBoxFanart.Tag = X Then
                 Try
-                    PictureBoxFanart.ImageLocation = NativePath(My.Settings.Workspace & "\data\" & ListBoxMembers.Items(id + 1) & "\fanart.jpg")
+                    PictureBoxFanart.ImageLocation = My.Settings.Workspace & "\data\" & ListBoxMembers.Items(id + 1) & "\fanart.jpg"
                     PictureBoxFanart.Tag = ListBoxMembers.Items(id + 1)
                     Exit For
                 Catch ex As Exception
-                    PictureBoxFanart.ImageLocation = NativePath(My.Settings.Workspace & "\data\" & ListBoxMembers.Items(0) & "\fanart.jpg")
+                    PictureBoxFanart.ImageLocation = My.Settings.Workspace & "\data\" & ListBoxMembers.Items(0) & "\fanart.jpg"
                     PictureBoxFanart.Tag = ListBoxMembers.Items(0)
                     Exit For
                 End Try
