@@ -176,4 +176,44 @@ Friend Module Media
             End Sub)
     End Sub
 
+    ''' <summary>
+    ''' Runs the action once the dialog is shown. Mono draws its file and folder dialogs itself,
+    ''' on a form the dialog keeps; the action fills that form and presses its button.
+    ''' </summary>
+    Private Sub WhenShown(ByVal dialog As CommonDialog, ByVal action As Action)
+        Dim shown As Form = Field(Of Form)(GetType(CommonDialog), dialog, "form")
+        Dim timer As New Timer With {.Interval = 100}
+        AddHandler timer.Tick,
+            Sub()
+                If shown.Visible Then
+                    timer.Stop()
+                    action()
+                End If
+            End Sub
+        timer.Start()
+    End Sub
+
+    Private Function Field(Of T)(ByVal owner As Type, ByVal dialog As CommonDialog, ByVal name As String) As T
+        Return owner.GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(dialog)
+    End Function
+
+    ''' <summary>Chooses the folder in the main window's folder dialog when it is next shown.</summary>
+    Public Sub PickFolder(ByVal folder As String)
+        Dim dialog As FolderBrowserDialog = My.MyProject.Forms.MainForm.FolderBrowserDialog
+        WhenShown(dialog,
+            Sub()
+                dialog.SelectedPath = folder
+                Field(Of Button)(GetType(FolderBrowserDialog), dialog, "okButton").PerformClick()
+            End Sub)
+    End Sub
+
+    ''' <summary>Opens the file in the file dialog when it is next shown.</summary>
+    Public Sub PickFile(ByVal dialog As FileDialog, ByVal file As String)
+        WhenShown(dialog,
+            Sub()
+                Field(Of ComboBox)(GetType(FileDialog), dialog, "fileNameComboBox").Text = file
+                Field(Of Button)(GetType(FileDialog), dialog, "openSaveButton").PerformClick()
+            End Sub)
+    End Sub
+
 End Module
