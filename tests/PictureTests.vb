@@ -49,4 +49,29 @@ Public Class PictureTests
             End Sub)
     End Sub
 
+    <Fact>
+    Public Sub ALocalPictureAddedOnTheFanartTabBecomesPosterAndFanart()
+        NewLibrary(0, "Harbour Lights")
+        Dim local As String = Path.Combine(Path.GetDirectoryName(My.Settings.Workspace), "local.jpg")
+        Using picture As New Bitmap(400, 600)
+            picture.Save(local, Imaging.ImageFormat.Jpeg)
+        End Using
+        RunProgram(
+            Sub(form)
+                SelectItems(form)
+                Assert.Empty(ProcessSelected(form))
+                SelectItems(form)
+                Dim fanart As PictureBox = Pictures(form, form.FanartTab, form.PanelFanarts)(0)
+                ' As a right click on a picture opens its menu.
+                GetType(ContextMenuStrip).GetMethod("SetSourceControl", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form.MenuAddImage, {fanart})
+                form.MenuAddImage.Show(fanart, Point.Empty)
+                PickFile(form.OpenImageDialog, local)
+                form.ItemAddImage.PerformClick()
+                Assert.Empty(ProcessSelected(form))
+                Dim folder As String = Path.Combine(My.Settings.Workspace, "data", "Harbour Lights")
+                Assert.Equal(File.ReadAllBytes(local), File.ReadAllBytes(Path.Combine(folder, "poster.jpg")))
+                Assert.Equal(File.ReadAllBytes(local), File.ReadAllBytes(Path.Combine(folder, "fanart.jpg")))
+            End Sub)
+    End Sub
+
 End Class
