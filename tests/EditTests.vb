@@ -14,6 +14,7 @@ Public Class EditTests
                 Assert.Empty(ProcessSelected(form))
                 Dim preview As String = Path.Combine(My.Settings.Workspace, "data", "Harbour Lights", "preview.jpg")
                 Dim before As Byte() = File.ReadAllBytes(preview)
+                Assert.Equal({"Harbour Lights", "1 " & GetString("63")}, {form.TextBoxTitle.Text, form.LeftStatusLabel.Text})
                 form.TextBoxTitle.Text = "Harbour Lights Revisited"
                 form.TextBoxGenres.Text = "Western"
                 Assert.Equal(GetString("60"), form.SplitButtonProcess.Text)

@@ -36,6 +36,10 @@ Public Class FilterTests
             "<selections><selection enabled=""yes""><name>Evenings</name><movie>The Glass Orchard</movie></selection></selections></groups>")
         RunProgram(
             Sub(form)
+                ' The type button switches to the TV shows (none here) and back.
+                form.SplitButtonType.PerformClick()
+                Assert.Equal({GetString("64"), ""}, {form.SplitButtonType.Text, String.Join(", ", Listed(form))})
+                form.SplitButtonType.PerformClick()
                 SelectItems(form)
                 Assert.Empty(ProcessSelected(form))
                 SelectItems(form, "Copper Sky")

@@ -2,7 +2,7 @@
 Public Class FolderTests
 
     <Fact>
-    Public Sub TheMediaFolderOpensInTheFileManager()
+    Public Sub TheMediaAndDataFoldersOpenInTheFileManager()
         NewLibrary(0, "Harbour Lights")
         Dim log As String = Path.Combine(Path.GetDirectoryName(My.Settings.Workspace), "explorer.log")
         Environment.SetEnvironmentVariable("EXPLORER_LOG", log)
@@ -10,15 +10,16 @@ Public Class FolderTests
             Sub(form)
                 SelectItems(form)
                 form.ItemMediaFolder.PerformClick()
+                form.ItemDataFolder.PerformClick()
             End Sub)
         ' The file manager starts on its own; its report comes a moment later.
         Dim waited As Integer = 0
-        Do Until File.Exists(log) OrElse waited > 100
+        Do Until (File.Exists(log) AndAlso File.ReadAllLines(log).Length = 2) OrElse waited > 100
             Threading.Thread.Sleep(100)
             waited += 1
         Loop
-        Assert.StartsWith("explorer: open ", File.ReadAllText(log))
-        Assert.Contains("Harbour Lights", File.ReadAllText(log))
+        Assert.All(File.ReadAllLines(log), Sub(line) Assert.Matches("^explorer: open .*Harbour Lights$", line))
+        Assert.Equal(2, File.ReadAllLines(log).Length)
     End Sub
 
 End Class
