@@ -93,4 +93,73 @@ Public Class SetupTests
         Assert.Equal({GetString("159"), GetString("160") & " !"}, results)
     End Sub
 
+    ''' <summary>Shows the Setup tab that holds the control, as a click on that tab does.</summary>
+    Private Shared Sub ShowTabOf(ByVal setup As SetupForm, ByVal control As Control)
+        Do Until TypeOf control Is TabPage
+            control = control.Parent
+        Loop
+        setup.TabControlSetup.SelectedTab = control
+    End Sub
+
+    <Fact>
+    Public Sub TheExportFolderCategoriesSelectionsAndShortcutsChosenShapeTheExport()
+        NewLibrary(0, "Harbour Lights")
+        File.WriteAllText(Path.Combine(My.Settings.Workspace, "groups.xml"),
+            "<?xml version=""1.0"" encoding=""utf-8""?><groups><sagas /><selections>" &
+            "<selection enabled=""yes""><name>Evenings</name><movie>Harbour Lights</movie></selection>" &
+            "<selection enabled=""yes""><name>Mornings</name><movie>Harbour Lights</movie></selection></selections></groups>")
+        ' A folder that is not empty gets a "yaDIS" folder of its own.
+        Dim dune As String = Path.Combine(Path.GetDirectoryName(My.Settings.Workspace), "Dune")
+        Directory.CreateDirectory(dune)
+        File.WriteAllText(Path.Combine(dune, "notes.txt"), "")
+        RunProgram(
+            Sub(form)
+                SelectItems(form)
+                Assert.Empty(ProcessSelected(form))
+                InSetup(form,
+                    Sub(setup)
+                        ShowTabOf(setup, setup.ButtonInterface)
+                        PickFolder(dune)
+                        WhenMessage(Sub(text) Return)
+                        setup.ButtonInterface.PerformClick()
+                        ShowTabOf(setup, setup.ListViewCategories)
+                        setup.CheckBoxActivateRecent.Checked = False
+                        ' Years, the seventh category.
+                        setup.ListViewCategories.Items(6).Checked = False
+                        ShowTabOf(setup, setup.ListViewSelections)
+                        setup.ListViewSelections.FindItemWithText("Mornings").Checked = False
+                        ShowTabOf(setup, setup.ListBoxShortcuts)
+                        setup.ComboBoxShortcutType.SelectedIndex = 0
+                        setup.ComboBoxSelectionList.SelectedItem = "Evenings"
+                        setup.ButtonAddShortcut.PerformClick()
+                        setup.ComboBoxShortcutType.SelectedIndex = 1
+                        For Each genre As String In {"Drama", "Romance"}
+                            setup.ComboBoxGenreList.SelectedItem = genre
+                            setup.ButtonAddShortcut.PerformClick()
+                        Next
+                        setup.ComboBoxShortcutType.SelectedIndex = 2
+                        setup.TextBoxShortcutName.Text = "Music"
+                        setup.TextBoxShortcutPath.Text = "smb://player/Music"
+                        setup.ButtonAddShortcut.PerformClick()
+                        ' Romance deleted, then Music dragged onto the first place.
+                        setup.ListBoxShortcuts.SelectedIndex = 2
+                        GetType(SetupForm).GetMethod("ListBoxShortcuts_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(setup, {setup.ListBoxShortcuts, New KeyEventArgs(Keys.Delete)})
+                        Dim target As Point = setup.ListBoxShortcuts.PointToScreen(setup.ListBoxShortcuts.GetItemRectangle(0).Location + New Size(2, 2))
+                        GetType(SetupForm).GetMethod("ListBoxShortcuts_DragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(setup, {setup.ListBoxShortcuts, New DragEventArgs(New DataObject(DataFormats.Text, "2"), 0, target.X, target.Y, DragDropEffects.Move, DragDropEffects.Move)})
+                        setup.ButtonSetupOK.PerformClick()
+                    End Sub)
+                Assert.True(form.SplitButtonExport.Enabled)
+                form.SplitButtonExport.PerformClick()
+                Dim export As String = Path.Combine(dune, "yaDIS")
+                Dim main As String = File.ReadAllText(Path.Combine(export, "dune_folder.txt"))
+                Assert.Equal({GetString("63"), "Music", "Evenings", "Drama"}, Text.RegularExpressions.Regex.Matches(main, "caption=(.*)\r").Cast(Of Text.RegularExpressions.Match).Select(Function(found) found.Groups(1).Value).ToArray())
+                Assert.Contains("media_url=smb://player/Music", main)
+                Dim movies As String = File.ReadAllText(Path.Combine(export, "00", "dune_folder.txt"))
+                Assert.DoesNotContain("media_url=02", movies)
+                Assert.DoesNotContain("media_url=09", movies)
+                Assert.Contains("media_url=01", movies)
+                Assert.Equal({"Evenings"}, Directory.GetDirectories(Path.Combine(export, "00", "01")).Select(Function(folder) Path.GetFileName(folder)).ToArray())
+            End Sub)
+    End Sub
+
 End Class
