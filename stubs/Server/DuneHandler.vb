@@ -9,6 +9,7 @@
 '   /cgi-bin/do?cmd=ir_code&ir_code={hex}                    → power (BC43BF00) toggles standby and
 '               navigator; the playback keys (pause E11EBF00, prev B649BF00, next E21DBF00, slow
 '               E51ABF00, rew E31CBF00, ff E41BBF00, B748BF00) keep the state, pause toggles speed 0/256
+' In standby the player takes only "nothing" and the power key, and refuses every other command.
 ' Every answer is status 200 and a <command_result> of <param name=".." value=".."/>: command_status
 ' (ok|failed), player_state, while playing playback_url and playback_speed, and for a refused
 ' command error_kind and error_description. One player per server, starting in navigator.
@@ -58,6 +59,9 @@ Public Class DuneHandler
         If request.RawPath <> "/cgi-bin/do" Then Return Nothing
         Dim cmd = If(request.Query("cmd"), "")
         SyncLock _lock
+            If _state = "standby" AndAlso cmd <> "nothing" AndAlso Not (cmd = "ir_code" AndAlso If(request.Query("ir_code"), "").ToUpperInvariant() = PowerCode) Then
+                Return Answer("operation_failed", "the player is in standby")
+            End If
             Select Case cmd
                 Case "nothing"
                     Return Answer()
