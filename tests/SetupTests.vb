@@ -162,4 +162,33 @@ Public Class SetupTests
             End Sub)
     End Sub
 
+    <Fact>
+    Public Sub TheAutoSelectionArticlesAndCertificationChosenAreUsedByProcessing()
+        NewLibrary(0, "The Glass Orchard", "Harbour Lights")
+        File.WriteAllText(Path.Combine(My.Settings.Workspace, "groups.xml"),
+            "<?xml version=""1.0"" encoding=""utf-8""?><groups><sagas /><selections>" &
+            "<selection enabled=""yes""><name>Evenings</name><movie>Old Film</movie></selection></selections></groups>")
+        RunProgram(
+            Sub(form)
+                InSetup(form,
+                    Sub(setup)
+                        ShowTabOf(setup, setup.CheckBoxAutoSelection)
+                        setup.CheckBoxAutoSelection.Checked = True
+                        setup.ComboBoxAutoSelection.Text = "Evenings"
+                        ShowTabOf(setup, setup.CheckBoxIgnoreArticles)
+                        setup.CheckBoxIgnoreArticles.Checked = True
+                        ShowTabOf(setup, setup.ComboBoxCertification)
+                        setup.ComboBoxCertification.SelectedIndex = 1
+                        setup.ButtonSetupOK.PerformClick()
+                    End Sub)
+                SelectItems(form)
+                Assert.Empty(ProcessSelected(form))
+                Dim groups As New XmlDocument
+                groups.Load(Path.Combine(My.Settings.Workspace, "groups.xml"))
+                Assert.Equal({"Old Film", "Harbour Lights", "The Glass Orchard"}, groups.SelectNodes("//selection/movie").Cast(Of XmlNode).Select(Function(movie) movie.InnerText).OrderBy(Function(name) name <> "Old Film").ThenBy(Function(name) name).ToArray())
+                Assert.Equal("Glass Orchard", Record("The Glass Orchard").SelectSingleNode("//info/sort_title").InnerText)
+                Assert.Equal("PG-13", Record("Harbour Lights").SelectSingleNode("//info/certification").InnerText)
+            End Sub)
+    End Sub
+
 End Class
