@@ -52,29 +52,32 @@ Public Class FilterTests
                 Assert.Equal({"Copper Sky"}, Listed(form))
                 form.CheckBoxInvertFilter.Checked = False
 
-                ' The genre, selection and group filters, each picked from the status menu.
+                ' The genre, selection and group filters, each picked from the status menu, then
+                ' kept by a refresh.
+                Dim filters As New List(Of String)
+                Dim refreshed As Action =
+                    Sub()
+                        form.SplitButtonRefresh.PerformClick()
+                        WaitFor(form.bgwScanMedias)
+                        filters.Add(My.Settings.Status & ": " & String.Join(", ", Listed(form)))
+                    End Sub
                 form.MenuStatus.Show(form, Point.Empty)
                 form.ItemGenreList.ShowDropDown()
-                form.MenuGenres.Items.Cast(Of ToolStripItem).First(Function(item) item.Text = "Drama").PerformClick()
-                Dim filters As New List(Of String)
-                filters.Add(String.Join(", ", Listed(form)))
+                ' A click on an entry, which the menu reports as its ItemClicked.
+                GetType(ToolStrip).GetMethod("OnItemClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form.MenuGenres, {New ToolStripItemClickedEventArgs(form.MenuGenres.Items.Cast(Of ToolStripItem).First(Function(item) item.Text = "Drama"))})
+                refreshed()
                 form.MenuStatus.Show(form, Point.Empty)
                 GetType(MainForm).GetMethod("Selection_MouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {New ToolStripMenuItem("Evenings"), New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})
                 form.MenuStatus.Close()
-                form.SplitButtonRefresh.PerformClick()
-                WaitFor(form.bgwScanMedias)
-                Assert.Equal("6", My.Settings.Status)
-                filters.Add(String.Join(", ", Listed(form)))
+                refreshed()
                 form.CheckBoxInvertFilter.Checked = True
-                filters.Add(String.Join(", ", Listed(form)))
+                refreshed()
                 form.CheckBoxInvertFilter.Checked = False
                 form.ItemAllSagas.PerformClick()
-                filters.Add(String.Join(", ", Listed(form)))
+                refreshed()
                 form.ItemAllSelections.PerformClick()
-                form.SplitButtonRefresh.PerformClick()
-                WaitFor(form.bgwScanMedias)
-                filters.Add(String.Join(", ", Listed(form)))
-                Assert.Equal({"Harbour Lights, The Glass Orchard", "The Glass Orchard", "Copper Sky, Harbour Lights", "Harbour Lights", "The Glass Orchard"}, filters)
+                refreshed()
+                Assert.Equal({"7: Harbour Lights, The Glass Orchard", "6: The Glass Orchard", "6: Copper Sky, Harbour Lights", "8: Harbour Lights", "9: The Glass Orchard"}, filters)
             End Sub)
     End Sub
 
