@@ -170,8 +170,8 @@ Partial Public Class ProcessForm
             Position += 1
 
         Catch ex As Exception
-            ' sort d'une erreur au moment de répliquer l'interface sur le support amovible, and
-            ' the export reports it when it ends.
+            ' sort d'une erreur au moment de répliquer l'interface sur le support amovible
+            ' The failure is kept for the export's completion to report.
             ExportError = True
             ExportErrorText = ex.Message
         End Try
