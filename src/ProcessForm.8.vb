@@ -391,11 +391,10 @@ Partial Public Class ProcessForm
         Dim Background As String = CurrentTemplate.Xml.SelectSingleNode("//template/movie").Attributes.GetNamedItem("background").Value
         Dim Extension As String = If(My.Settings.UseAAI, ".aai", ".jpg")
         Dim Pages As New Dictionary(Of String, XmlNode)
-        Dim Processed As New List(Of XmlNode)
-        Dim Members As List(Of XmlNode)
+        Dim Processed, Members As List(Of XmlNode)
         Dim Menu As String = ""
         Dim Groups As String
-        Dim Folder, Letter, Name As String
+        Dim Folder, Letter, Name, PageBackground As String
         Dim Count, GroupCount As Integer
         Dim Shortcuts As New XmlDocument
 
@@ -406,11 +405,10 @@ Partial Public Class ProcessForm
         ' Only the movies with a page in 00\99 are listed, in the order of their sort titles.
         For Each Item As XmlNode In Medias
             If Item.SelectSingleNode("//item/type").InnerText = MediaType.Movie AndAlso Directory.Exists(Root & "\00\99\" & Item.SelectSingleNode("//item/filename").InnerText) Then
-                Processed.Add(Item)
                 Pages.Add(Item.SelectSingleNode("//item/filename").InnerText, Item)
             End If
         Next
-        Processed = Processed.OrderBy(Function(Item) Item.SelectSingleNode("//info/sort_title").InnerText).ToList()
+        Processed = Pages.Values.OrderBy(Function(Item) Item.SelectSingleNode("//info/sort_title").InnerText).ToList()
         Dim Listed = Function(Group As XmlNode) Group.SelectNodes("movie").Cast(Of XmlNode).Where(Function(Movie) Pages.ContainsKey(Movie.InnerText)).Select(Function(Movie) Pages(Movie.InnerText)).ToList()
 
         Directory.CreateDirectory(Root & "\00\00")
@@ -438,16 +436,15 @@ Partial Public Class ProcessForm
                     Next
                 End If
                 If Directory.Exists(Folder) Then
-                    If i = 2 Then CreateAlphabet(Folder)
+                    PageBackground = "../00/background.aai"
+                    If i = 2 Or i = 4 Or i = 5 Then CreateAlphabet(Folder)
                     If i = 4 Or i = 5 Then
-                        CreateAlphabet(Folder)
                         CreateMenuBackground(Background, CurrentTemplate.Xml.SelectSingleNode("//template/menu/index/" & If(i = 4, "actors", "directors")), Folder)
                         ' The letter pages below take the same picture as background2.
                         File.Copy(Folder & "\background" & Extension, Folder & "\background2" & Extension, True)
-                        CreateDF(Folder, MenuSettings("background.aai", "icon_sel.aai"))
-                    Else
-                        CreateDF(Folder, MenuSettings("../00/background.aai", "icon_sel.aai"))
+                        PageBackground = "background.aai"
                     End If
+                    CreateDF(Folder, MenuSettings(PageBackground, "icon_sel.aai"))
                     Menu &= MenuItem(Count, GetString(41 + i), Format(i + 1, "00"))
                 End If
             End If
