@@ -50,10 +50,9 @@ Public Class EditTests
     <Fact>
     Public Sub DeletingAnItemTakesItsFoldersIndexEntriesAndGroupsAway()
         NewLibrary(0, "Harbour Lights", "The Glass Orchard")
-        File.WriteAllText(Path.Combine(My.Settings.Workspace, "groups.xml"),
-            "<?xml version=""1.0"" encoding=""utf-8""?><groups><sagas><saga><name>Harbours</name><sort_name>Harbours</sort_name>" &
-            "<poster>Harbour Lights</poster><fanart>Harbour Lights</fanart><movie>Harbour Lights</movie><movie>The Glass Orchard</movie></saga></sagas>" &
-            "<selections><selection enabled=""yes""><name>Evenings</name><movie>Harbour Lights</movie></selection></selections></groups>")
+        WriteGroups(
+            "<saga><name>Harbours</name><sort_name>Harbours</sort_name><poster>Harbour Lights</poster><fanart>Harbour Lights</fanart><movie>Harbour Lights</movie><movie>The Glass Orchard</movie></saga>",
+            "<selection enabled=""yes""><name>Evenings</name><movie>Harbour Lights</movie></selection>")
         RunProgram(
             Sub(form)
                 SelectItems(form)
@@ -65,8 +64,7 @@ Public Class EditTests
                 Assert.False(Directory.Exists(Index("99", "Harbour Lights")))
                 Assert.DoesNotContain("Harbour Lights", File.ReadAllText(Index("04", "Drama", "dune_folder.txt")))
                 Assert.False(Directory.Exists(Index("04", "Romance")))
-                Dim groups As New XmlDocument
-                groups.Load(Path.Combine(My.Settings.Workspace, "groups.xml"))
+                Dim groups As XmlDocument = SavedGroups()
                 Assert.Equal("<movie>The Glass Orchard</movie>", String.Concat(groups.SelectNodes("//movie").Cast(Of XmlNode).Select(Function(movie) movie.OuterXml)))
                 Assert.Equal("The Glass Orchard", groups.SelectSingleNode("//saga/poster").InnerText)
             End Sub)

@@ -19,10 +19,9 @@ Public Class ExportTests
     Public Sub ExportMirrorsTheInterfaceWithItsMenusAndDropsARemovedMovie()
         NewLibrary(0, "Harbour Lights", "Copper Sky")
         Dim export As String = NewExportFolder()
-        File.WriteAllText(Path.Combine(My.Settings.Workspace, "groups.xml"),
-            "<?xml version=""1.0"" encoding=""utf-8""?><groups><sagas><saga><name>Harbours</name><sort_name>Harbours</sort_name>" &
-            "<poster>Harbour Lights</poster><fanart>Harbour Lights</fanart><movie>Harbour Lights</movie></saga></sagas>" &
-            "<selections><selection enabled=""yes""><name>Favourites</name><movie>Copper Sky</movie></selection></selections></groups>")
+        WriteGroups(
+            HarboursSaga,
+            "<selection enabled=""yes""><name>Favourites</name><movie>Copper Sky</movie></selection>")
         RunProgram(
             Sub(form)
                 SelectItems(form)

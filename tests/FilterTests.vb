@@ -6,9 +6,7 @@ Public Class FilterTests
     <Fact>
     Public Sub ASagaFilterStaysOnAfterARefresh()
         NewLibrary(0, "Harbour Lights", "Copper Sky")
-        File.WriteAllText(Path.Combine(My.Settings.Workspace, "groups.xml"),
-            "<?xml version=""1.0"" encoding=""utf-8""?><groups><sagas><saga><name>Harbours</name><sort_name>Harbours</sort_name>" &
-            "<poster>Harbour Lights</poster><fanart>Harbour Lights</fanart><movie>Harbour Lights</movie></saga></sagas><selections /></groups>")
+        WriteGroups(HarboursSaga, "")
         RunProgram(
             Sub(form)
                 ' A saga entry of the status menu, picked while that menu is open.
@@ -30,10 +28,9 @@ Public Class FilterTests
     <Fact>
     Public Sub EachFilterListsItsItemsStaysOnAfterARefreshAndInverts()
         NewLibrary(0, "Harbour Lights", "The Glass Orchard", "Copper Sky")
-        File.WriteAllText(Path.Combine(My.Settings.Workspace, "groups.xml"),
-            "<?xml version=""1.0"" encoding=""utf-8""?><groups><sagas><saga><name>Harbours</name><sort_name>Harbours</sort_name>" &
-            "<poster>Harbour Lights</poster><fanart>Harbour Lights</fanart><movie>Harbour Lights</movie></saga></sagas>" &
-            "<selections><selection enabled=""yes""><name>Evenings</name><movie>The Glass Orchard</movie></selection></selections></groups>")
+        WriteGroups(
+            HarboursSaga,
+            "<selection enabled=""yes""><name>Evenings</name><movie>The Glass Orchard</movie></selection>")
         RunProgram(
             Sub(form)
                 ' The type button switches to the TV shows (none here) and back.

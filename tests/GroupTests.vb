@@ -16,9 +16,7 @@ Public Class GroupTests
 
     ''' <summary>The group's movies in groups.xml, as saved.</summary>
     Private Function Members(ByVal group As String) As String
-        Dim groups As New XmlDocument
-        groups.Load(Path.Combine(My.Settings.Workspace, "groups.xml"))
-        Return String.Join(", ", groups.SelectNodes("//name[.=""" & group & """]/../movie").Cast(Of XmlNode).Select(Function(movie) movie.InnerText))
+        Return String.Join(", ", SavedGroups().SelectNodes("//name[.=""" & group & """]/../movie").Cast(Of XmlNode).Select(Function(movie) movie.InnerText))
     End Function
 
     <Fact>

@@ -216,4 +216,20 @@ Friend Module Media
             End Sub)
     End Sub
 
+    ''' <summary>A saga of one title, Harbour Lights, which also gives its poster and fanart.</summary>
+    Public Const HarboursSaga As String = "<saga><name>Harbours</name><sort_name>Harbours</sort_name><poster>Harbour Lights</poster><fanart>Harbour Lights</fanart><movie>Harbour Lights</movie></saga>"
+
+    ''' <summary>Writes the workspace's groups.xml with these sagas and selections.</summary>
+    Public Sub WriteGroups(ByVal sagas As String, ByVal selections As String)
+        File.WriteAllText(Path.Combine(My.Settings.Workspace, "groups.xml"),
+            "<?xml version=""1.0"" encoding=""utf-8""?><groups><sagas>" & sagas & "</sagas><selections>" & selections & "</selections></groups>")
+    End Sub
+
+    ''' <summary>The workspace's groups.xml, as saved.</summary>
+    Public Function SavedGroups() As XmlDocument
+        Dim groups As New XmlDocument
+        groups.Load(Path.Combine(My.Settings.Workspace, "groups.xml"))
+        Return groups
+    End Function
+
 End Module

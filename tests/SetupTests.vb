@@ -104,10 +104,9 @@ Public Class SetupTests
     <Fact>
     Public Sub TheExportFolderCategoriesSelectionsAndShortcutsChosenShapeTheExport()
         NewLibrary(0, "Harbour Lights")
-        File.WriteAllText(Path.Combine(My.Settings.Workspace, "groups.xml"),
-            "<?xml version=""1.0"" encoding=""utf-8""?><groups><sagas /><selections>" &
-            "<selection enabled=""yes""><name>Evenings</name><movie>Harbour Lights</movie></selection>" &
-            "<selection enabled=""yes""><name>Mornings</name><movie>Harbour Lights</movie></selection></selections></groups>")
+        WriteGroups(
+            "",
+            "<selection enabled=""yes""><name>Evenings</name><movie>Harbour Lights</movie></selection><selection enabled=""yes""><name>Mornings</name><movie>Harbour Lights</movie></selection>")
         ' A folder that is not empty gets a "yaDIS" folder of its own.
         Dim dune As String = Path.Combine(Path.GetDirectoryName(My.Settings.Workspace), "Dune")
         Directory.CreateDirectory(dune)
@@ -165,9 +164,9 @@ Public Class SetupTests
     <Fact>
     Public Sub TheAutoSelectionArticlesAndCertificationChosenAreUsedByProcessing()
         NewLibrary(0, "The Glass Orchard", "Harbour Lights")
-        File.WriteAllText(Path.Combine(My.Settings.Workspace, "groups.xml"),
-            "<?xml version=""1.0"" encoding=""utf-8""?><groups><sagas /><selections>" &
-            "<selection enabled=""yes""><name>Evenings</name><movie>Old Film</movie></selection></selections></groups>")
+        WriteGroups(
+            "",
+            "<selection enabled=""yes""><name>Evenings</name><movie>Old Film</movie></selection>")
         RunProgram(
             Sub(form)
                 InSetup(form,
@@ -183,8 +182,7 @@ Public Class SetupTests
                     End Sub)
                 SelectItems(form)
                 Assert.Empty(ProcessSelected(form))
-                Dim groups As New XmlDocument
-                groups.Load(Path.Combine(My.Settings.Workspace, "groups.xml"))
+                Dim groups As XmlDocument = SavedGroups()
                 Assert.Equal({"Old Film", "Harbour Lights", "The Glass Orchard"}, groups.SelectNodes("//selection/movie").Cast(Of XmlNode).Select(Function(movie) movie.InnerText).OrderBy(Function(name) name <> "Old Film").ThenBy(Function(name) name).ToArray())
                 Assert.Equal("Glass Orchard", Record("The Glass Orchard").SelectSingleNode("//info/sort_title").InnerText)
                 Assert.Equal("PG-13", Record("Harbour Lights").SelectSingleNode("//info/certification").InnerText)
