@@ -43,13 +43,20 @@ Public Class GroupTests
                 Assert.Null(XmlGroups.SelectSingleNode("//saga/name[.=""Skies""]"))
 
                 SagaToEdit = "Harbours"
-                WhenReady(Of SagaForm)(Function(editor) editor.PictureBoxPoster.Image IsNot Nothing,
+                ' A user sees a picture before clicking it; Mono's PictureBox throws when its picture
+                ' changes during its own load.
+                Dim shown As Func(Of PictureBox, Boolean) = Function(picture) picture.Image IsNot Nothing AndAlso picture.Image IsNot picture.InitialImage
+                WhenReady(Of SagaForm)(Function(editor) shown(editor.PictureBoxPoster) AndAlso shown(editor.PictureBoxFanart),
                     Sub(editor)
                         Assert.NotSame(editor.PictureBoxPoster.ErrorImage, editor.PictureBoxPoster.Image)
                         editor.TextBoxName.Text = "Harbour Tales"
                         editor.TextBoxSortName.Text = "Tales"
                         editor.ListBoxMembers.SelectedItem = "Harbour Lights"
                         GetType(SagaForm).GetMethod("ListBoxMembers_KeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(editor, {editor.ListBoxMembers, New KeyEventArgs(Keys.Delete)})
+                        ' The removed member's fanart gives way to the first member's.
+                        Do Until shown(editor.PictureBoxFanart)
+                            Application.DoEvents()
+                        Loop
                         GetType(SagaForm).GetMethod("PictureBoxFanart_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(editor, {editor.PictureBoxFanart, EventArgs.Empty})
                         editor.ButtonOK.PerformClick()
                     End Sub)
