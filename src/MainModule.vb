@@ -113,7 +113,7 @@ Module MainModule
                 ' On first run, this is the two-letter prefix of the UI culture, e.g. "fr" from
                 ' "fr-FR". It falls back to "en" when no such file exists.
                 My.Settings.Language = Globalization.CultureInfo.CurrentUICulture.Name.Substring(0, 2)
-                If IO.File.Exists("languages\" & My.Settings.Language & ".xml") = False Then
+                If IO.File.Exists(NativePath("languages\" & My.Settings.Language & ".xml")) = False Then
                     My.Settings.Language = "en"
                 End If
             End If

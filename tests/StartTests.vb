@@ -42,4 +42,19 @@ Public Class StartTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub TheFirstStartTakesTheSystemsLanguage()
+        NewLibrary(0)
+        Globalization.CultureInfo.DefaultThreadCurrentUICulture = New Globalization.CultureInfo("fr-FR")
+        Try
+            RunProgram(
+                Sub(form)
+                    Assert.Equal("fr", GetString("0"))
+                    Assert.Equal("Réglages", form.SplitButtonSetup.Text)
+                End Sub)
+        Finally
+            Globalization.CultureInfo.DefaultThreadCurrentUICulture = Nothing
+        End Try
+    End Sub
+
 End Class
