@@ -216,6 +216,11 @@ Public Class ChangeForm
         Close()
 
         If SelectedItem.SelectSingleNode("//item/type").InnerText = 0 Then ProcessForm.RemoveFromIndex(CType(SelectedItem, XmlElement))
+        ' A TV show's pages are the old show's: its interface folder goes, as when it is deleted,
+        ' so that every season and episode page is drawn for the new one.
+        If SelectedItem.SelectSingleNode("//item/type").InnerText = 1 Then
+            Try : Directory.Delete(My.Settings.Workspace & "\interface\01\" & SelectedItem.SelectSingleNode("//item/filename").InnerText, True) : Catch ex As Exception : End Try
+        End If
 
         Try : SelectedItem.RemoveChild(SelectedItem.SelectSingleNode("//info")) : Catch ex As Exception : End Try
 

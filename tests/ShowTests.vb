@@ -46,8 +46,15 @@ Public Class ShowTests
             Sub(form)
                 SelectItems(form)
                 ProcessSelected(form)
+                ' The old show's pages are dated back, so that any one that survives shows.
+                Dim show As String = Path.Combine(My.Settings.Workspace, "interface", "01", "Lantern Coast")
+                Dim old As New DateTime(2000, 1, 1)
+                For Each page As String In Directory.GetFiles(show, "*", SearchOption.AllDirectories)
+                    File.SetLastWriteTimeUtc(page, old)
+                Next
                 ChangeTitle(form, "The Quiet Ledger")
                 Assert.Equal("80002", Record("Lantern Coast").SelectSingleNode("//info/id").InnerText)
+                Assert.All(Directory.GetFiles(show, "*", SearchOption.AllDirectories), Sub(page) Assert.True(File.GetLastWriteTimeUtc(page) > old, page))
             End Sub)
     End Sub
 
