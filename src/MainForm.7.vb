@@ -611,13 +611,13 @@ Partial Public Class MainForm
         If ListViewMedias.SelectedItems.Count = 0 Then
             'If noone selected
             DisableEdit()
-            PictureSynopsis.ImageLocation = "none"
+            Try : PictureSynopsis.ImageLocation = "none" : Catch ex As Exception : End Try
             SplitButtonProcess.Enabled = False
             Exit Sub
         ElseIf ListViewMedias.SelectedItems.Count > 1 Then
             'If more than 1 media selected
             DisableEdit()
-            PictureSynopsis.ImageLocation = "none"
+            Try : PictureSynopsis.ImageLocation = "none" : Catch ex As Exception : End Try
             ' With more than one item selected, Process stays enabled but editing is disabled.
             SplitButtonProcess.Enabled = True
             Exit Sub
@@ -633,17 +633,17 @@ Partial Public Class MainForm
                 'If media are ready to be created
                 DisableEdit()
                 SplitButtonProcess.Enabled = False
-                PictureSynopsis.ImageLocation = NativePath(My.Settings.Workspace & "\data\" & render.SelectSingleNode("//item/filename").InnerText & "\preview.jpg")
+                Try : PictureSynopsis.ImageLocation = NativePath(My.Settings.Workspace & "\data\" & render.SelectSingleNode("//item/filename").InnerText & "\preview.jpg") : Catch ex As Exception : End Try
             Case ProcessStatus.NoInformation
                 'If media data not found
                 DisableEdit()
-                PictureSynopsis.ImageLocation = "none"
+                Try : PictureSynopsis.ImageLocation = "none" : Catch ex As Exception : End Try
                 SplitButtonProcess.Enabled = True
             Case Else
                 'For all the good datas, enable edit controls
                 EnableEdit()
                 SplitButtonProcess.Enabled = True
-                PictureSynopsis.ImageLocation = NativePath(My.Settings.Workspace & "\data\" & render.SelectSingleNode("//item/filename").InnerText & "\preview.jpg")
+                Try : PictureSynopsis.ImageLocation = NativePath(My.Settings.Workspace & "\data\" & render.SelectSingleNode("//item/filename").InnerText & "\preview.jpg") : Catch ex As Exception : End Try
         End Select
 
     End Sub
@@ -658,13 +658,13 @@ Partial Public Class MainForm
         If ListViewMedias.SelectedItems.Count = 0 Then
             'If noone selected
             DisableEdit()
-            PictureSynopsis.ImageLocation = "none"
+            Try : PictureSynopsis.ImageLocation = "none" : Catch ex As Exception : End Try
             SplitButtonProcess.Enabled = False
             Exit Sub
         ElseIf ListViewMedias.SelectedItems.Count > 1 Then
             'If more than 1 media selected
             DisableEdit()
-            PictureSynopsis.ImageLocation = "none"
+            Try : PictureSynopsis.ImageLocation = "none" : Catch ex As Exception : End Try
             SplitButtonProcess.Enabled = True
             Exit Sub
         End If
@@ -678,17 +678,17 @@ Partial Public Class MainForm
                 'If media are ready to be created
                 DisableEdit()
                 SplitButtonProcess.Enabled = False
-                PictureSynopsis.ImageLocation = NativePath(My.Settings.Workspace & "\data\" & render.SelectSingleNode("//item/filename").InnerText & "\preview.jpg")
+                Try : PictureSynopsis.ImageLocation = NativePath(My.Settings.Workspace & "\data\" & render.SelectSingleNode("//item/filename").InnerText & "\preview.jpg") : Catch ex As Exception : End Try
             Case ProcessStatus.NoInformation
                 'If media data not found
                 DisableEdit()
-                PictureSynopsis.ImageLocation = "none"
+                Try : PictureSynopsis.ImageLocation = "none" : Catch ex As Exception : End Try
                 SplitButtonProcess.Enabled = True
             Case Else
                 'For all the good datas, enable edit controls
                 EnableEdit()
                 SplitButtonProcess.Enabled = True
-                PictureSynopsis.ImageLocation = NativePath(My.Settings.Workspace & "\data\" & render.SelectSingleNode("//item/filename").InnerText & "\preview.jpg")
+                Try : PictureSynopsis.ImageLocation = NativePath(My.Settings.Workspace & "\data\" & render.SelectSingleNode("//item/filename").InnerText & "\preview.jpg") : Catch ex As Exception : End Try
         End Select
 
     End Sub

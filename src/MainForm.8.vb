@@ -35,6 +35,15 @@ Partial Public Class MainForm
     End Sub
 
 
+    ''' <summary>
+    ''' A new picture asked for while one loads cancels that load; under Mono the new one is
+    ''' refused until then (the setters that follow the list's selection catch that), so it is
+    ''' loaded when the cancelled load ends.
+    ''' </summary>
+    Private Sub PictureSynopsis_LoadCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs) Handles PictureSynopsis.LoadCompleted
+        If e.Cancelled Then PictureSynopsis.LoadAsync()
+    End Sub
+
     Private Sub PictureSynopsis_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureSynopsis.DoubleClick
         ImageForm.PicturePreview.ImageLocation = PictureSynopsis.ImageLocation
         ImageForm.Width = Screen.FromControl(Me).Bounds.Width - 64
@@ -211,9 +220,10 @@ Partial Public Class MainForm
     Private Sub ContextMenuDataFolder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ItemDataFolder.Click
         Dim path As String
         Dim ItemNode As Xml.XmlNode = ListViewMedias.SelectedItems(0).Tag
-        ' Each media has its own data folder at Workspace\data\<filename>.
+        ' Each media has its own data folder at Workspace\data\<filename>. The folder is quoted, so
+        ' that it arrives whole, spaces and "\" kept.
         path = My.Settings.Workspace & "\data\" & ItemNode.SelectSingleNode("//item/filename").InnerText
-        Process.Start("explorer.exe", path)
+        Process.Start("explorer.exe", """" & path & """")
     End Sub
 
     Private Sub ContextMenuMediaFolder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ItemMediaFolder.Click
@@ -226,7 +236,7 @@ Partial Public Class MainForm
         Else
             path = ItemNode.SelectSingleNode("//item/path").InnerText
         End If
-        Process.Start("explorer.exe", path)
+        Process.Start("explorer.exe", """" & path & """")
     End Sub
 
     Private Sub OpenTMDb_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ItemTMDB.Click
@@ -508,7 +518,7 @@ Partial Public Class MainForm
         ' The list is emptied before the scan worker starts, and the controls stay deactivated
         ' until it finishes.
         ListViewMedias.Items.Clear()
-        PictureSynopsis.ImageLocation = "none"
+        Try : PictureSynopsis.ImageLocation = "none" : Catch ex As Exception : End Try
         RightStatusLabel.Text = GetString("72") & "..."
         LeftStatusLabel.Text = ""
         bgwScanMedias.RunWorkerAsync()

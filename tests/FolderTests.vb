@@ -3,7 +3,7 @@ Public Class FolderTests
 
     <Fact>
     Public Sub TheMediaAndDataFoldersOpenInTheFileManager()
-        NewLibrary(0, "Harbour Lights")
+        Dim library As String = NewLibrary(0, "Harbour Lights")
         Dim log As String = Path.Combine(Path.GetDirectoryName(My.Settings.Workspace), "explorer.log")
         Environment.SetEnvironmentVariable("EXPLORER_LOG", log)
         RunProgram(
@@ -18,8 +18,8 @@ Public Class FolderTests
             Threading.Thread.Sleep(100)
             waited += 1
         Loop
-        Assert.All(File.ReadAllLines(log), Sub(line) Assert.Matches("^explorer: open .*Harbour Lights$", line))
-        Assert.Equal(2, File.ReadAllLines(log).Length)
+        ' The whole folders, as the program names them (the two start apart, in either order).
+        Assert.Equal({"explorer: open " & library & "\Harbour Lights", "explorer: open " & My.Settings.Workspace & "\data\Harbour Lights"}, File.ReadAllLines(log).OrderBy(Function(line) line))
     End Sub
 
 End Class

@@ -21,9 +21,19 @@ Public Class ProcessTests
                 Assert.Contains("smb://player/Library/Harbour Lights/Harbour Lights.mkv", File.ReadAllText(Path.Combine(page, "dune_folder.txt")))
                 Assert.True(Directory.Exists(Path.Combine(My.Settings.Workspace, "interface", "00", "04", "Drama")))
                 Assert.Equal(CInt(MediaStatus.NotChecked), form.ListViewMedias.Items(0).StateImageIndex)
-                SelectItems(form)
-                form.PictureSynopsis.Load()
-                Assert.Equal(1920, form.PictureSynopsis.Image.Width)
+                ' A click, then Ctrl+A at once, twenty times: its keys come up while a picture loads;
+                ' the program goes on, and the picture shown is the selection's.
+                Dim keyUp As Reflection.MethodInfo = GetType(MainForm).GetMethod("ListViewMedias_KeyUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                For i As Integer = 1 To 20
+                    SelectItems(form)
+                    For Each key As Keys In {Keys.Control Or Keys.A, Keys.ControlKey}
+                        keyUp.Invoke(form, {form.ListViewMedias, New KeyEventArgs(key)})
+                    Next
+                    Do While form.PictureSynopsis.Image Is form.PictureSynopsis.InitialImage
+                        Application.DoEvents()
+                    Loop
+                    Assert.Equal(1920, form.PictureSynopsis.Image.Width)
+                Next
             End Sub)
     End Sub
 

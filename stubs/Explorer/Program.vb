@@ -5,17 +5,15 @@
 ' output, and the same line appended to the file named by EXPLORER_LOG when that is set. Exit code 0.
 '
 ' What arrives: Mono 6.8's Process.Start (UseShellExecute) glues "explorer.exe" and the argument
-' string into one command line and splits it like a shell (g_shell_parse_argv) before exec. So the
-' folder arrives split at spaces, with every backslash outside quotes already taken as an escape
-' and dropped ("/tmp/x y\data\My Movie" arrives as "/tmp/x", "ydataMy", "Movie"). The folder is
-' rebuilt as well as that allows: the arguments joined with single spaces (runs of spaces become
-' one), and any backslash that did survive turned into "/".
+' string into one command line and splits it like a shell (g_shell_parse_argv) before exec. The
+' program quotes the folder, so it arrives whole as one argument, spaces and backslashes kept, and
+' is reported as it came (arguments that a caller left unquoted are joined with single spaces).
 
 Module Program
 
     Function Main(ByVal args As String()) As Integer
         Dim utf8 As New UTF8Encoding(False)
-        Dim folder As String = String.Join(" ", args).Replace("\", "/")
+        Dim folder As String = String.Join(" ", args)
         Dim line As String = "explorer: open " & folder
         Using stdout As New StreamWriter(Console.OpenStandardOutput(), utf8)
             stdout.Write(line & vbLf)
