@@ -139,6 +139,8 @@ Partial Public Class MainForm
 #Region "Selections"
 
     Private Sub MenuSelections_Opening(sender As System.Object, e As System.ComponentModel.CancelEventArgs) Handles MenuSelections.Opening
+        ' Shared by ItemSelections and ItemSelectionList: Mono closes the menus through OwnerItem.
+        MenuSelections.OwnerItem = If(MenuStatus.Visible, ItemSelectionList, ItemSelections)
         CreateMenuSelections()
     End Sub
 
@@ -241,6 +243,8 @@ Partial Public Class MainForm
     Private Sub Selection_MouseHover(sender As ToolStripMenuItem, e As EventArgs)
         ' Holds the name of the last hovered selection for the shared MenuSelection commands.
         SelectionToEdit = sender.Text
+        ' Under Mono, entering one item closes the shared MenuSelection for the others.
+        sender.ShowDropDown()
     End Sub
 
     Private Sub MenuDeleteSelection_Click(sender As System.Object, e As System.EventArgs) Handles MenuDeleteSelection.Click
@@ -306,6 +310,11 @@ Partial Public Class MainForm
         Catch ex As Exception
 
         End Try
+    End Sub
+
+    Private Sub TextBoxNewSelection_Click(sender As Object, e As EventArgs) Handles TextBoxNewSelection.Click
+        ' Under Mono, Enter on the selected box clicks it instead of reaching KeyDown.
+        TextBoxNewSelection_KeyDown(sender, New KeyEventArgs(Keys.Return))
     End Sub
 
     Private Sub TextBoxNewSelection_KeyDown(sender As Object, e As KeyEventArgs) Handles TextBoxNewSelection.KeyDown

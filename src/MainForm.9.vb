@@ -683,6 +683,9 @@ Partial Public Class MainForm
 
     Private Sub MenuSagas_Opening(sender As System.Object, e As System.ComponentModel.CancelEventArgs) Handles MenuSagas.Opening
 
+        ' MenuSagas drops down from ItemSagas and from ItemSagaList, and Mono closes the menus
+        ' through OwnerItem, so it is set to the item that opens it now.
+        MenuSagas.OwnerItem = If(MenuStatus.Visible, ItemSagaList, ItemSagas)
         CreateMenuSagas()
 
     End Sub
@@ -758,6 +761,9 @@ Partial Public Class MainForm
         ' MenuSaga is shared by every saga entry, so the hovered entry's name is recorded here for
         ' the edit and delete commands to use.
         SagaToEdit = sender.Text
+        ' Every entry shares MenuSaga, so under Mono entering one closes it for the others; it is
+        ' shown again here for the hovered entry.
+        sender.ShowDropDown()
 
     End Sub
 
@@ -818,6 +824,13 @@ Partial Public Class MainForm
 #End Region
 
 #Region "NewSaga"
+
+    Private Sub TextBoxNewSaga_Click(sender As Object, e As System.EventArgs) Handles TextBoxNewSaga.Click
+
+        ' Under Mono, Enter on the selected box clicks it instead of reaching KeyDown.
+        TextBoxNewSaga_KeyDown(sender, New KeyEventArgs(Keys.Enter))
+
+    End Sub
 
     Private Sub TextBoxNewSaga_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles TextBoxNewSaga.KeyDown
 

@@ -8,10 +8,13 @@ Public Class GroupTests
         GetType(MainForm).GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {sender, e})
     End Sub
 
-    ''' <summary>Types a name in a menu's text box and presses Enter.</summary>
+    ''' <summary>
+    ''' Types a name in a menu's text box and presses Enter, which under Mono clicks the box that
+    ''' the mouse selected.
+    ''' </summary>
     Private Sub Enter(ByVal form As MainForm, ByVal box As ToolStripTextBox, ByVal name As String)
         box.Text = name
-        Handle(form, box.Name & "_KeyDown", box, New KeyEventArgs(Keys.Enter))
+        box.PerformClick()
     End Sub
 
     ''' <summary>The group's movies in groups.xml, as saved.</summary>
