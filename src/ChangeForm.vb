@@ -22,7 +22,8 @@ Public Class ChangeForm
                     If Language <> "fr" Then Language = "en"
                     XMLDoc.Load("http://passion-xbmc.org/scraper/API/1/Movie.Search/" & base64_UserName & "/" & sha1_Password & "/IMDB/" & Language & "/XML/YOUR_PASSION_XBMC_API_KEY/" & TextBoxManualSearch.Text.ToLower.Replace("tt", "").TrimStart("0"))
             End Select
-            ChangeID = "tt" & String.Format("{0:0000000}", Val(XMLDoc.SelectSingleNode("//imdb").InnerText))
+            ' The movie database gives the id as imdb_id ("tt0133093"), the second one as imdb.
+            ChangeID = "tt" & String.Format("{0:0000000}", Val(XMLDoc.SelectSingleNode("//imdb | //imdb_id").InnerText.Replace("tt", "")))
             DoChange()
         Catch ex As Exception
             MessageBox.Show(GetString("142") & " !", GetString("126") & " !", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -45,6 +46,7 @@ Public Class ChangeForm
                         Try
                             XMLDoc.Load("http://api.themoviedb.org/2.1/Movie.search/" & Language & "/xml/YOUR_TMDB_API_KEY/" & SearchTitle)
                         Catch ex As Exception
+                            MessageBox.Show(GetString("109") & " !", GetString("126") & " !", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         End Try
                         XMLNodeList = XMLDoc.GetElementsByTagName("movie")
                         For Each XMLNode In XMLNodeList
@@ -89,6 +91,7 @@ Public Class ChangeForm
                         Try
                             XMLDoc.Load("http://passion-xbmc.org/scraper/API/1/Movie.Search/" & base64_UserName & "/" & sha1_Password & "/Title/" & Language & "/XML/YOUR_PASSION_XBMC_API_KEY/" & SearchTitle)
                         Catch ex As Exception
+                            MessageBox.Show(GetString("109") & " !", GetString("126") & " !", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         End Try
                         XMLNodeList = XMLDoc.GetElementsByTagName("movie")
                         For Each XMLNode In XMLNodeList
@@ -135,6 +138,7 @@ Public Class ChangeForm
                 Try
                     XMLDoc.Load("http://www.thetvdb.com/api/GetSeries.php?seriesname=" & SearchTitle & "&language=" & Language)
                 Catch ex As Exception
+                    MessageBox.Show(GetString("109") & " !", GetString("126") & " !", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 End Try
                 XMLNodeList = XMLDoc.GetElementsByTagName("Series")
                 For Each XMLNode In XMLNodeList

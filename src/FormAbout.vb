@@ -52,7 +52,7 @@ Public Class FormAbout
         ' Draws the divider at y=362, the bottom edge of PanelAbout (placed at 0,0, height 362),
         ' between the white panel and the buttons. Keep both numbers in step if the panel is
         ' resized.
-        e.Graphics.DrawLine(New Pen(Color.LightGray, 1), 0, 362, Me.Width - 1, 362)
+        e.Graphics.DrawLine(Pens.LightGray, 0, 362, Me.Width - 1, 362)
     End Sub
 #End Region
 

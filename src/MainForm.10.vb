@@ -51,8 +51,14 @@ Partial Public Class MainForm
             ' it.
             XmlSaga.AppendChild(XmlMovie)
 
+            ' As in MoveToSaga, a saga left with other movies gets its covers from the first of them.
             If Not OldSaga Is Nothing Then
-                If OldSaga.SelectSingleNode("movie") Is Nothing Then RemoveSaga(OldSaga)
+                If OldSaga.SelectSingleNode("movie") Is Nothing Then
+                    RemoveSaga(OldSaga)
+                Else
+                    If OldSaga.SelectSingleNode("poster").InnerText = XmlMovie.InnerText Then OldSaga.SelectSingleNode("poster").InnerText = OldSaga.SelectSingleNode("movie").InnerText
+                    If OldSaga.SelectSingleNode("fanart").InnerText = XmlMovie.InnerText Then OldSaga.SelectSingleNode("fanart").InnerText = OldSaga.SelectSingleNode("movie").InnerText
+                End If
             End If
         Catch ex As Exception
 

@@ -171,11 +171,9 @@ Partial Public Class MainForm
                                 objXmlItem.Save(My.Settings.Workspace & "\data\" & objChildDir.Name & "\data.xml")
                             End If
                         End If
-                    Catch ex As Exception
-                        ' Any failure above, including a data.xml that fails to parse or lacks an
-                        ' expected element, replaces the record with a fresh default. This drops
-                        ' whatever the record held. An exception inside this handler is not
-                        ' caught.
+                    Catch ex As XmlException
+                        ' A data.xml that fails to parse is replaced with a fresh default. An
+                        ' exception inside this handler is not caught.
                         Directory.CreateDirectory(My.Settings.Workspace & "\data\" & objChildDir.Name)
                         objXmlItem.LoadXml("<?xml version='1.0' encoding='utf-8'?>" & _
                         "<data>" & _
@@ -196,6 +194,9 @@ Partial Public Class MainForm
                         objXmlItem.SelectSingleNode("//item/type").InnerText = objFolder.SelectSingleNode("type").InnerText
                         Thread.Sleep(1)
                         objXmlItem.Save(My.Settings.Workspace & "\data\" & objChildDir.Name & "\data.xml")
+                    Catch ex As Exception
+                        ' Any other failure, such as a locked file or a missing element, leaves
+                        ' the stored record as it is.
                     End Try
                 Next
 
@@ -210,11 +211,8 @@ Partial Public Class MainForm
                             And Not ((objChildFile.Attributes And FileAttributes.Hidden) = FileAttributes.Hidden) _
                             And Not objChildFile.Name.Contains("~") And Not objChildFile.Name.StartsWith("_") Then
                                 For Each custfct In files
-                                    ' This is a substring test of the lowercased extension against
-                                    ' each listed entry. Any extension contained in one of them
-                                    ' matches. For example, ".mp" is contained in ".mpg", and an
-                                    ' empty extension is contained in every entry.
-                                    If custfct.Contains(LCase(objChildFile.Extension)) Then
+                                    ' The lowercased extension must equal a listed entry.
+                                    If custfct = LCase(objChildFile.Extension) Then
                                         If Not File.Exists(My.Settings.Workspace & "\data\" & objChildFile.Name & "\data.xml") Then
                                             Directory.CreateDirectory(My.Settings.Workspace & "\data\" & objChildFile.Name)
                                             If File.Exists(My.Settings.Workspace & "\data\" & objChildFile.Name & "\item.xml") Then
@@ -296,7 +294,7 @@ Partial Public Class MainForm
                                     End If
                                 Next
                             End If
-                        Catch ex As Exception
+                        Catch ex As XmlException
                             Directory.CreateDirectory(My.Settings.Workspace & "\data\" & objChildFile.Name)
                             objXmlItem.LoadXml("<?xml version='1.0' encoding='utf-8'?>" & _
                             "<data>" & _
@@ -317,6 +315,7 @@ Partial Public Class MainForm
                             objXmlItem.SelectSingleNode("//item/type").InnerText = objFolder.SelectSingleNode("type").InnerText
                             Thread.Sleep(1)
                             objXmlItem.Save(My.Settings.Workspace & "\data\" & objChildFile.Name & "\data.xml")
+                        Catch ex As Exception
                         End Try
                     Next
                 End If
@@ -362,9 +361,9 @@ Partial Public Class MainForm
                     End If
                 End If
             Catch ex As Exception
-                ' A record that cannot be read or lacks an expected element has its whole
-                ' directory deleted.
-                Directory.Delete(childDir.FullName, True)
+                ' Only a record that fails to parse has its whole directory deleted; any other
+                ' failure leaves it on disk, out of the list.
+                If TypeOf ex Is XmlException Then Directory.Delete(childDir.FullName, True)
             End Try
         Next
     End Sub

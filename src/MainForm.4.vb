@@ -218,8 +218,10 @@ Partial Public Class MainForm
 
     Private Sub bgwDuneIP_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bgwDuneIP.RunWorkerCompleted
 
-        ' Runs on every outcome, including the early exit when the probe fails.
+        ' Runs on every outcome, including the early exit when the probe fails. A command that
+        ' failed after the probe is reported as a refused one is.
         Me.Cursor = Cursors.Default
+        If e.Error IsNot Nothing Then MessageBox.Show(GetString("158") & " !" & vbCrLf & vbCrLf & DuneCommand, GetString("126") & "!", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
     End Sub
 

@@ -26,7 +26,7 @@ Partial Public Class MainForm
                 ' own XmlDocument.
                 If CDbl(item.SelectSingleNode("//item/type").InnerText) = My.Settings.Type Then
                     For Each genre As XmlNode In item.SelectNodes("//genre")
-                        If (Not LoadedGenres.Contains(genre.InnerText + "|")) Then
+                        If (Not LoadedGenres.Contains("|" + genre.InnerText + "|")) Then
                             LoadedGenres = LoadedGenres + genre.InnerText + "|"
                         End If
                     Next

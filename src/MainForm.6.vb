@@ -306,9 +306,9 @@ Partial Public Class MainForm
             Me.Invoke(d, Picture)
         Else
             ' Banners fill two rows column by column. Index 0 gives Left 6 and Top 24, index 1
-            ' gives Left 6 and Top 112, and index 2 gives Left 318 and Top 24. This layout does
-            ' not add AutoScrollPosition.
-            Picture.Left = Fix((PanelCovers.Controls.Count - 1) / 2) * (300 + 12) + 6
+            ' gives Left 6 and Top 112, and index 2 gives Left 318 and Top 24, with no scroll. As
+            ' for covers, AutoScrollPosition.X is added.
+            Picture.Left = PanelCovers.AutoScrollPosition.X + Fix((PanelCovers.Controls.Count - 1) / 2) * (300 + 12) + 6
             ' A nonzero Mod result converts to True, so odd indexes go to the lower row.
             If (PanelCovers.Controls.Count - 1) Mod 2 Then
                 Picture.Top = 112

@@ -457,7 +457,7 @@ Partial Public Class MainForm
             My.Settings.Upgrade()
             ' The empty check keeps a setting with no stored version from showing the notice and
             ' setting DoReset.
-            If My.Settings.Version < "2.1.8" And My.Settings.Version <> "" Then
+            If My.Settings.Version <> "" AndAlso New Version(My.Settings.Version) < New Version("2.1.8") Then
                 MessageBox.Show(GetString("188"), GetString("187"), MessageBoxButtons.OK, MessageBoxIcon.Information)
                 My.Settings.DoReset = 1
             End If
@@ -492,7 +492,7 @@ Partial Public Class MainForm
     Private Sub MainForm_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
 
         If My.Settings.MovieDB = 1 Then
-            SetupForm.bgwGetCredits.RunWorkerAsync()
+            SetupForm.bgwGetCredits.RunWorkerAsync({SetupForm.TextBoxUser.Text, SetupForm.TextBoxPassword.Text})
         End If
 
         'Set edit detail page disposition

@@ -344,9 +344,11 @@ Partial Public Class MainForm
             ParentPanel = ParentControl
         End If
         If OpenImageDialog.ShowDialog = System.Windows.Forms.DialogResult.OK Then
-            ' The image is added as a banner only when the template defines a TV banner and the
-            ' current media is a series. Otherwise it is added as a cover.
-            If (Not CurrentTemplate.Xml.SelectSingleNode("//template/tv/banner") Is Nothing) And CurrentMedia.SelectSingleNode("//item/type").InnerText = SettingsType.Series Then
+            ' Outside the fanart panel, the image is added as a banner only when the template
+            ' defines a TV banner and the current media is a series. Otherwise it is added as a
+            ' cover.
+            If ParentPanel Is PanelFanarts Then
+            ElseIf (Not CurrentTemplate.Xml.SelectSingleNode("//template/tv/banner") Is Nothing) And CurrentMedia.SelectSingleNode("//item/type").InnerText = SettingsType.Series Then
                 PictureBox = New PictureBox
                 ' Banners are 300x55, covers 126x168 and fanarts 300x168.
                 PictureBox.Size = New Size(300, 55)
@@ -374,7 +376,7 @@ Partial Public Class MainForm
                 ParentPanel.ScrollControlIntoView(PictureBox)
                 SelectCover(PictureBox, EventArgs.Empty)
             End If
-            ' For the fanart panel, a fanart picture is also created and selected.
+            ' For the fanart panel, a fanart picture is created and selected instead.
             If ParentPanel Is PanelFanarts Then
                 PictureBox = New PictureBox
                 PictureBox.Size = New Size(300, 168)

@@ -370,8 +370,10 @@ Partial Public Class MainForm
 
             ' Paths starting with // are evaluated from the root of the document holding
             ' XmlNodeMedia, not relative to it. Type 0 is a film; any other number is treated as
-            ' episodes. A non-numeric value makes CDbl throw.
-            If CDbl(XmlNodeMedia.SelectSingleNode("//item/type").InnerText) = 0 Then
+            ' episodes. A non-numeric value makes CDbl throw. With no video file found there is
+            ' nothing to play, and the test below skips the rest.
+            If VideoFiles Is Nothing Then
+            ElseIf CDbl(XmlNodeMedia.SelectSingleNode("//item/type").InnerText) = 0 Then
                 'Film
                 MediaLocalUrl = VideoFiles(0)
                 ' Keeps only the file name, e.g. "D:\Movies\Alien\Alien.mkv" gives "Alien.mkv".
@@ -566,14 +568,14 @@ Partial Public Class MainForm
             MenuGenres.AutoClose = True
             MenuGenres.ShowCheckMargin = False
         Else
-            ' Wraps the list in bars so each genre is matched by name followed by a bar. For
+            ' Wraps the list in bars so each genre is matched by name between bars. For
             ' example, "Action, Drama" becomes "|Action|Drama|". Only one space after each comma
             ' is removed.
             Dim Genres As String = "|" & TextBoxGenres.Text.Replace(",", "|").Replace("| ", "|") & "|"
             MenuGenres.AutoClose = False
             MenuGenres.ShowCheckMargin = True
             For Each MenuItem As ToolStripMenuItem In MenuGenres.Items
-                If Genres.Contains(MenuItem.Text & "|") Then
+                If Genres.Contains("|" & MenuItem.Text & "|") Then
                     MenuItem.Checked = True
                 Else
                     MenuItem.Checked = False

@@ -161,7 +161,7 @@ Partial Public Class ProcessForm
             Dim sLang As String
             Try
                 sLang = GetString("0")
-                If sLang = "th" Or sLang = "bg" Or sLang = "ro" Then sLang = "en"
+                If sLang = "th" Or sLang = "bg" Or sLang = "ro" Or sLang = "hu" Or sLang = "et" Then sLang = "en"
                 wci.DownloadFile("http://thetvdb.com/api/YOUR_THETVDB_API_KEY/series/" & sID & "/all/" & sLang & ".zip", "temp\" & sLang & ".zip")
                 Shell("cmd /c bin\7z.exe e temp\" & sLang & ".zip -otemp", AppWinStyle.Hide, True, -1)
             Catch ex As Exception
@@ -399,10 +399,10 @@ Partial Public Class ProcessForm
                 xmlMediaInfo = xmlTemp.SelectSingleNode("//mediainfo/video/codec")
 
                 sourceFormat = UCase(xmlMediaInfo.InnerText)
-                If "8BPS AVDJ AVRN RLE RP2A A2PR SMC ZYGO JPEG H263".Contains(sourceFormat) Then sourceFormat = "QuickTime"
-                If "BLZ0 DIGI DXGM EM4A EPHV FMP4 FVFW HDX4 M4CC M4S2 MP4S MP4V MVXM RMP4 SEDG SMP4 UMP4 WV1F GEOX".Contains(sourceFormat) Then sourceFormat = "MPEG-4"
+                If " 8BPS AVDJ AVRN RLE RP2A A2PR SMC ZYGO JPEG H263 ".Contains(" " & sourceFormat & " ") Then sourceFormat = "QuickTime"
+                If " BLZ0 DIGI DXGM EM4A EPHV FMP4 FVFW HDX4 M4CC M4S2 MP4S MP4V MVXM RMP4 SEDG SMP4 UMP4 WV1F GEOX ".Contains(" " & sourceFormat & " ") Then sourceFormat = "MPEG-4"
                 If sourceFormat.Contains("AVC") Then sourceFormat = "AVC"
-                If "H264 X264 VSSH".Contains(sourceFormat) Then sourceFormat = "H.264"
+                If " H264 X264 VSSH ".Contains(" " & sourceFormat & " ") Then sourceFormat = "H.264"
                 If sourceFormat.Contains("3IV") Then sourceFormat = "3IVX"
                 If sourceFormat.Contains("VC1") Then sourceFormat = "VC-1"
                 If sourceFormat.Contains("DIV") Or sourceFormat = "DX50" Then sourceFormat = "DivX"
@@ -410,7 +410,7 @@ Partial Public Class ProcessForm
                 If sourceFormat.Contains("MPEG-1") Or sourceFormat.Contains("MPEG1") Or sourceFormat.Contains("PIM1") Then sourceFormat = "MPEG-1"
                 If sourceFormat.Contains("MPEG-2") Or sourceFormat.Contains("MPEG2") Or sourceFormat.Contains("MMES") Then sourceFormat = "MPEG-2"
                 If sourceFormat.Contains("WMV") Or sourceFormat = "WVP2" Then sourceFormat = "WMV"
-                If "RV10 RV13 RV20 RV30 RV40".Contains(sourceFormat) Then sourceFormat = "RealVideo"
+                If " RV10 RV13 RV20 RV30 RV40 ".Contains(" " & sourceFormat & " ") Then sourceFormat = "RealVideo"
                 If sourceFormat = "THEORA" Then sourceFormat = "Ogg"
 
                 xmlMediaInfo.InnerText = sourceFormat
@@ -420,7 +420,7 @@ Partial Public Class ProcessForm
 
                 xmlMediaInfo = xmlTemp.SelectSingleNode("//mediainfo/video/aspectratio")
 
-                Select Case xmlMediaInfo.InnerText.Substring(0, 3)
+                Select Case Strings.Left(xmlMediaInfo.InnerText, 3)
                     Case "1.2"
                         xmlMediaInfo.InnerText = "1.25:1"
                     Case "1.3"
@@ -466,7 +466,7 @@ Partial Public Class ProcessForm
                 If sourceFormat = "A_TRUEHD" Then sourceFormat = "AC3+"
 
                 If sourceFormat.Contains("OGG") Or sourceFormat.Contains("VORBIS") Then sourceFormat = "Vorbis"
-                If "160 161 162".Contains(sourceFormat) Then sourceFormat = "WMA"
+                If " 160 161 162 ".Contains(" " & sourceFormat & " ") Then sourceFormat = "WMA"
                 If sourceFormat.Contains("PCM") Then sourceFormat = "PCM"
                 If sourceFormat.Contains("MPA") Or sourceFormat = "55" Then sourceFormat = "MP3"
 

@@ -270,11 +270,10 @@ Partial Public Class ProcessForm
                             End Try
                         Case "rating"
                             Try
-                                ' Both "." and "," are turned into the current decimal separator
-                                ' before Val, and the value is rounded to a whole number to name
-                                ' the icon. With a "." separator, 7.6 gives 8.png. Math.Round
-                                ' rounds halves to even, so 6.5 gives 6.png.
-                                CaseFile = CurrentTemplate.Path & "\" & Math.Round(Val(XmlInfo.SelectSingleNode("//info/rating").InnerText.Replace(".", NumberFormat.NumberDecimalSeparator).Replace(",", NumberFormat.NumberDecimalSeparator)), 0) & ".png"
+                                ' A "," is turned into ".", the only decimal mark Val reads, and the
+                                ' value is rounded to a whole number to name the icon. 7.6 and 7,6
+                                ' give 8.png. Math.Round rounds halves to even, so 6.5 gives 6.png.
+                                CaseFile = CurrentTemplate.Path & "\" & Math.Round(Val(XmlInfo.SelectSingleNode("//info/rating").InnerText.Replace(",", ".")), 0) & ".png"
                                 Try
                                     GraphicsObject.DrawImage(Image.FromFile(NativePath(CaseFile)), ImageX, ImageY, ImageWidth, ImageHeight)
                                 Catch ex As Exception

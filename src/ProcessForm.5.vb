@@ -307,8 +307,7 @@ Partial Public Class ProcessForm
                                 ' gives "6.png" and 7.5 gives "8.png".
                                 myImage = CurrentTemplate.Path & "\" & Math.Round(Val(XmlInfo.SelectSingleNode _
                                            ("//info/rating").InnerText.Replace _
-                                           (".", NumberFormat.NumberDecimalSeparator).Replace _
-                                           (",", NumberFormat.NumberDecimalSeparator)), 0) & ".png"
+                                           (",", ".")), 0) & ".png"
                                 grxEpisodeBackImage.DrawImage(Image.FromFile(NativePath(myImage)), X, Y, InnerWidth, InnerHeight)
                             Catch ex As Exception
                             End Try
@@ -889,8 +888,7 @@ Partial Public Class ProcessForm
                                         Try
                                             myImage = CurrentTemplate.Path & "\" & Math.Round(Val(EpisodesNode.SelectSingleNode _
                                                         ("rating").InnerText.Replace _
-                                                        (".", NumberFormat.NumberDecimalSeparator).Replace _
-                                                        (",", NumberFormat.NumberDecimalSeparator)), 0) & ".png"
+                                                        (",", ".")), 0) & ".png"
 
                                             grxEpisodeIcon.DrawImage(Image.FromFile(NativePath(myImage)), X, Y, InnerWidth, InnerHeight)
                                         Catch
@@ -904,7 +902,7 @@ Partial Public Class ProcessForm
                                     Case "resolution"
                                         Try
                                             myImage = CurrentTemplate.Path & "\" & EpisodesNode.SelectSingleNode("mediainfo/video/resolution").InnerText & ".png"
-                                            grxEpisodeInfo.DrawImage(Image.FromFile(NativePath(myImage)), X, Y, InnerWidth, InnerHeight)
+                                            grxEpisodeIcon.DrawImage(Image.FromFile(NativePath(myImage)), X, Y, InnerWidth, InnerHeight)
                                         Catch
                                         End Try
                                     Case "aspect"
@@ -914,13 +912,13 @@ Partial Public Class ProcessForm
                                             ' "2.35.png".
                                             TempString = EpisodesNode.SelectSingleNode("mediainfo/video/aspectratio").InnerText.Replace(":", "_").Replace("_1", "")
                                             myImage = CurrentTemplate.Path & "\" & TempString & ".png"
-                                            grxEpisodeInfo.DrawImage(Image.FromFile(NativePath(myImage)), X, Y, InnerWidth, InnerHeight)
+                                            grxEpisodeIcon.DrawImage(Image.FromFile(NativePath(myImage)), X, Y, InnerWidth, InnerHeight)
                                         Catch
                                         End Try
                                     Case "framerate"
                                         Try
                                             myImage = CurrentTemplate.Path & "\" & EpisodesNode.SelectSingleNode("mediainfo/video/framerate").InnerText & ".png"
-                                            grxEpisodeInfo.DrawImage(Image.FromFile(NativePath(myImage)), X, Y, InnerWidth, InnerHeight)
+                                            grxEpisodeIcon.DrawImage(Image.FromFile(NativePath(myImage)), X, Y, InnerWidth, InnerHeight)
                                         Catch
                                         End Try
                                     Case "frequency"
@@ -950,7 +948,7 @@ Partial Public Class ProcessForm
                                             Catch ex As Exception
                                             End Try
                                             myImage = CurrentTemplate.Path & "\" & TempString & "hz.png"
-                                            grxEpisodeInfo.DrawImage(Image.FromFile(NativePath(myImage)), X, Y, InnerWidth, InnerHeight)
+                                            grxEpisodeIcon.DrawImage(Image.FromFile(NativePath(myImage)), X, Y, InnerWidth, InnerHeight)
                                         Catch
                                         End Try
                                 End Select
@@ -1386,7 +1384,7 @@ Partial Public Class ProcessForm
                             File.Delete(XmlInfo.SelectSingleNode("//item/path").InnerText & "\background.aai")
                         End If
 
-                        VSDString = "background_order=before_all|background_path=background.jpg" & _
+                        VSDString = "background_order=before_all|background_path=background.aai" & _
                                     "|use_icon_view=yes" & _
                                     "|icon_path=icon.aai" & _
                                     "|icon_valign=center" & _

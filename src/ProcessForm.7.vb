@@ -66,8 +66,8 @@ Partial Public Class ProcessForm
                 End Try
                 ' The last field of every item is icon_valign, so a caption is always followed by
                 ' "|". A stored caption therefore always passes this check, and the item is
-                ' updated instead of appended twice.
-                If DuneAdditionalText.Contains(Caption & "|") = False Then
+                ' updated instead of appended twice; only a whole caption field matches.
+                If DuneAdditionalText.Contains(".caption=" & Caption & "|") = False Then
 
                     Dim itemcount As Integer
                     Try
@@ -84,7 +84,7 @@ Partial Public Class ProcessForm
 
                 Else
                     ' if the item is already present, just update the scale factor of the icon.
-                    Dim regex As New Regex("item.\d{1,5}.caption=" & Caption.Replace("(", "\(").Replace(")", "\)").Replace("[", "\[").Replace("]", "\]").Replace("{", "\{").Replace("}", "\}").Replace("$", "\$").Replace("-", "\-").Replace("+", "\+") & "\|")
+                    Dim regex As New Regex("item.\d{1,5}.caption=" & Regex.Escape(Caption) & "\|")
                     Dim matchlist As MatchCollection
                     matchlist = regex.Matches(DuneAdditionalText)
                     If matchlist.Count > 0 Then
@@ -195,7 +195,7 @@ Partial Public Class ProcessForm
                     Catch ex As Exception
                     End Try
                     ' then the text
-                    g3.DrawString(IndexItem, icon_font, TextBrush, New Rectangle(64, 2, 64, 64), StrFormat)
+                    g3.DrawString(strIndexItem, icon_font, TextBrush, New Rectangle(64, 2, 64, 64), StrFormat)
                     AAImageLib.AAI.SaveAAI(bitmap, PathName & "\" & IndexItem & "\icon.aai")
 
                     ' selected colored icon
@@ -215,7 +215,7 @@ Partial Public Class ProcessForm
                     Catch ex As Exception
                     End Try
                     ' then the text
-                    g3.DrawString(IndexItem, icon_font, TextBrush, New Rectangle(64, 2, 64, 64), StrFormat)
+                    g3.DrawString(strIndexItem, icon_font, TextBrush, New Rectangle(64, 2, 64, 64), StrFormat)
                     AAImageLib.AAI.SaveAAI(bitmap, PathName & "\" & IndexItem & "\icon_sel.aai")
 
 
@@ -340,7 +340,7 @@ Partial Public Class ProcessForm
 
                 ' The caption has to be followed by CRLF, so only a caption line ending exactly
                 ' there is matched, not a longer caption starting with the same text.
-                Dim regex As New Regex("item.\d{1,5}.caption=" & Caption.Replace("(", "\(").Replace(")", "\)").Replace("[", "\[").Replace("]", "\]").Replace("{", "\{").Replace("}", "\}").Replace("$", "\$").Replace("-", "\-").Replace("+", "\+") & "\r\n")
+                Dim regex As New Regex("item.\d{1,5}.caption=" & Regex.Escape(Caption) & "\r\n")
                 Dim matchlist As MatchCollection
                 matchlist = regex.Matches(DuneAdditionalText)
                 If matchlist.Count > 0 Then

@@ -99,13 +99,14 @@ Partial Public Class ProcessForm
                                 destinEnt.Attributes = (destinEnt.Attributes And Not FileAttributes.ReadOnly)
                             End If
 
-                            ' A failed copy is skipped silently, and the loop goes on with the
-                            ' next entry.
+                            ' A failed copy is kept for the export's completion to report, and the
+                            ' loop goes on with the next entry.
                             CType(srcEnt, FileInfo).CopyTo(destName & "\" & srcEnt.Name, True)
 
                             'si une erreur intervient, affecte l'erreur à ex
                         Catch ex As Exception
-
+                            ExportError = True
+                            ExportErrorText = ex.Message
                         End Try
 
                     End If
@@ -149,7 +150,11 @@ Partial Public Class ProcessForm
                     Dim _destDir As DirectoryInfo = CType(dele.Value, DirectoryInfo)
                     ' supprime le dossier qui n'existe plus dans la source
                     If _destDir.Exists Then
-                        ' This is a recursive delete, so the whole subtree goes.
+                        ' This is a recursive delete, so the whole subtree goes; read-only files
+                        ' lose the flag first, as above.
+                        For Each _destFile As FileInfo In _destDir.GetFiles("*", SearchOption.AllDirectories)
+                            _destFile.Attributes = FileAttributes.Normal
+                        Next
                         Directory.Delete(_destDir.FullName, True)
                     End If
 
@@ -243,7 +248,7 @@ Partial Public Class ProcessForm
     End Sub
 
     Private Sub ProcessForm_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
-        e.Graphics.DrawLine(New Pen(Color.LightGray, 1), 0, 162, Me.Width - 1, 162)
+        e.Graphics.DrawLine(Pens.LightGray, 0, 162, Me.Width - 1, 162)
     End Sub
 
     Private Sub SetTitle(ByVal Text As String)

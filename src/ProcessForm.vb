@@ -322,7 +322,7 @@ Partial Class ProcessForm
         If My.Settings.MovieDB = 1 Then
             If Not SetupForm.bgwGetCredits.IsBusy Then
                 ' RunWorkerAsync throws if the worker is already running, hence the IsBusy test.
-                SetupForm.bgwGetCredits.RunWorkerAsync()
+                SetupForm.bgwGetCredits.RunWorkerAsync({SetupForm.TextBoxUser.Text, SetupForm.TextBoxPassword.Text})
             End If
         End If
 

@@ -108,7 +108,7 @@ Public Class SagaForm
 
     Private Sub ListBoxMembers_DragDrop(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles ListBoxMembers.DragDrop
 
-        If e.Data.GetDataPresent(DataFormats.Text) Then
+        If e.Data.GetDataPresent(DataFormats.Text) AndAlso IsNumeric(e.Data.GetData(DataFormats.Text)) Then
             Dim data As Integer = CInt(e.Data.GetData(DataFormats.Text))
             Dim conPosition As Integer = ListBoxMembers.IndexFromPoint(ListBoxMembers.PointToClient(New Point(e.X, e.Y)))
             ' Drops on the empty area below the last item give -1 and are ignored.

@@ -60,8 +60,8 @@ Partial Public Class SetupForm
             If ComboBoxMode.SelectedIndex = 0 Or ComboBoxMode.SelectedIndex > 0 And folder.SelectSingleNode("type").InnerText = 0 Then ' Only category Dune Movies for Multimode
                 item = ListViewMediaFolders.Items.Add(folder.SelectSingleNode("path").InnerText)
                 ' The Tag keeps the XmlNode owned by Folders. SaveFolders appends these same nodes
-                ' back after resetting the document, so only folders present in this list are
-                ' written.
+                ' back after resetting the document, so only folders present in this list, and
+                ' in a multimode profile the unlisted ones, are written.
                 item.Tag = folder
                 item.SubItems.Add(" ")
                 ' The second column shows the dunepath only in mode 0 outside basic mode.
@@ -80,10 +80,16 @@ Partial Public Class SetupForm
     ''' </summary>
     Private Sub SaveFolders()
         Dim item As ListViewItem
+        ' A multimode profile lists only folders of type 0; the others are kept as they are.
+        Dim Unlisted As New List(Of Xml.XmlNode)
+        If ComboBoxMode.SelectedIndex > 0 Then Unlisted.AddRange(Folders.SelectNodes("//folder[type!=0]").Cast(Of Xml.XmlNode))
         ' The file is rebuilt from scratch, so the saved order is the list order.
         Folders.LoadXml("<?xml version='1.0' encoding='utf-8'?><folders></folders>")
         For Each item In ListViewMediaFolders.Items
             Folders.DocumentElement.AppendChild(CType(item.Tag, Xml.XmlNode))
+        Next
+        For Each Folder As Xml.XmlNode In Unlisted
+            Folders.DocumentElement.AppendChild(Folder)
         Next
         Folders.Save(My.Settings.Workspace & "\folders.xml")
     End Sub
@@ -202,7 +208,7 @@ Partial Public Class SetupForm
         For Each Movie In Medias
             If Movie.SelectSingleNode("//item/type").InnerText = 0 Then ' Load list of genres only for movies
                 For Each Genre In Movie.SelectNodes("//genre")
-                    If Not LoadedGenres.Contains(Genre.InnerText) Then
+                    If Not (LoadedGenres & "|").Contains("|" & Genre.InnerText & "|") Then
                         LoadedGenres = LoadedGenres & "|" & Genre.InnerText
                         ComboBoxGenreList.Items.Add(Genre.InnerText)
                     End If

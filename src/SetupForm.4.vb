@@ -635,7 +635,7 @@ Partial Public Class SetupForm
             ' Credits are fetched automatically only when both credentials are filled in, no fetch
             ' is running and CPCredits is still 0.
             If TextBoxUser.Text <> "" And TextBoxPassword.Text <> "" And bgwGetCredits.IsBusy <> True And CPCredits = 0 Then
-                bgwGetCredits.RunWorkerAsync()
+                bgwGetCredits.RunWorkerAsync({TextBoxUser.Text, TextBoxPassword.Text})
             End If
         End If
     End Sub
@@ -649,7 +649,7 @@ Partial Public Class SetupForm
             Cursor = Cursors.WaitCursor
             ButtonSetupOK.Enabled = False
             ButtonSetupCancel.Enabled = False
-            bgwGetCredits.RunWorkerAsync()
+            bgwGetCredits.RunWorkerAsync({TextBoxUser.Text, TextBoxPassword.Text})
         End If
     End Sub
 #End Region

@@ -9,13 +9,14 @@ Partial Public Class SetupForm
         'get CP credits:
         Dim Usr, Pwd As String
         Dim SZXMLDoc = New XmlDocument
+        ' The account boxes are read on the UI thread by the caller and come in as the argument.
         Try
-            If TextBoxUser.Text = "" And TextBoxPassword.Text = "" Then
+            If e.Argument(0) = "" And e.Argument(1) = "" Then
                 Usr = My.Settings.DBUser
                 Pwd = My.Settings.DBPassword
             Else
-                Usr = TextBoxUser.Text
-                Pwd = TextBoxPassword.Text
+                Usr = e.Argument(0)
+                Pwd = e.Argument(1)
             End If
             EncodeCredentials(Usr, Pwd)
             SZXMLDoc.Load("http://passion-xbmc.org/scraper/API/1/User.GetInfos/" & base64_UserName & "/" & sha1_Password & "/fr/XML/YOUR_API_KEY")

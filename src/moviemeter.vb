@@ -7,7 +7,7 @@ Public Class Moviemeter
     Public SessionID As String
     Public ApiKey As String = "YOUR_MOVIEMETER_API_KEY"
 
-    Public Sub GetStarted()
+    Public Sub GetStarted(Optional ByVal Retry As Boolean = True)
         '//Setting up MovieMeter for use
         Dim SessionKey As String = Nothing
         Dim SessionInfo As XmlRpcStruct = New XmlRpcStruct
@@ -25,8 +25,8 @@ Public Class Moviemeter
                 Try
                     SessionInfo = MovieMeterProxy.GetSessionInfo(ApiKey)
                 Catch ex As Exception
-                    'retry
-                    GetStarted()
+                    'retry, once
+                    If Retry Then GetStarted(False)
                 End Try
 
                 If Not SessionInfo Is Nothing Then

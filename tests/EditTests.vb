@@ -15,6 +15,9 @@ Public Class EditTests
                 Dim preview As String = Path.Combine(My.Settings.Workspace, "data", "Harbour Lights", "preview.jpg")
                 Dim before As Byte() = File.ReadAllBytes(preview)
                 Assert.Equal({"Harbour Lights", "1 " & GetString("63")}, {form.TextBoxTitle.Text, form.LeftStatusLabel.Text})
+                ' The sort title, with a "?", is the caption of the index entries that the next edit moves.
+                form.TextBoxSortTitle.Text = "Harbour Lights?"
+                Assert.Empty(ProcessSelected(form))
                 form.TextBoxTitle.Text = "Harbour Lights Revisited"
                 form.TextBoxGenres.Text = "Western"
                 Assert.Equal(GetString("60"), form.SplitButtonProcess.Text)
@@ -57,6 +60,11 @@ Public Class EditTests
             Sub(form)
                 SelectItems(form)
                 Assert.Empty(ProcessSelected(form))
+                ' A sort title that ends another caption of the same index gets its own entry.
+                SelectItems(form, "The Glass Orchard")
+                form.TextBoxSortTitle.Text = "Lights"
+                Assert.Empty(ProcessSelected(form))
+                Assert.Contains("caption=Lights", File.ReadAllText(Index("04", "Drama", "dune_folder.txt")))
                 SelectItems(form, "Harbour Lights")
                 form.ItemDelete.PerformClick()
                 WaitFor(form.bgwDeleteMedias)

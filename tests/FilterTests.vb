@@ -39,6 +39,17 @@ Public Class FilterTests
                 form.SplitButtonType.PerformClick()
                 SelectItems(form)
                 Assert.Empty(ProcessSelected(form))
+                ' A genre that ends another one is listed too: each Drama record gets "Period
+                ' Drama" first, while Copper Sky, with neither, is shown.
+                For Each title As String In {"Harbour Lights", "The Glass Orchard"}
+                    Dim data As XmlDocument = Record(title)
+                    data.SelectSingleNode("//genres").PrependChild(data.CreateElement("genre")).InnerText = "Period Drama"
+                    data.Save(Path.Combine(My.Settings.Workspace, "data", title, "data.xml"))
+                Next
+                SelectItems(form, "Copper Sky")
+                form.SplitButtonRefresh.PerformClick()
+                WaitFor(form.bgwScanMedias)
+                Assert.Contains("Drama", form.MenuGenres.Items.Cast(Of ToolStripItem).Select(Function(item) item.Text))
                 SelectItems(form, "Copper Sky")
                 form.ItemToggleCheckState.PerformClick()
                 form.ItemChecked.PerformClick()

@@ -50,7 +50,7 @@ Public Class PictureTests
     End Sub
 
     <Fact>
-    Public Sub ALocalPictureAddedOnTheFanartTabBecomesPosterAndFanart()
+    Public Sub ALocalPictureAddedOnTheFanartTabBecomesTheFanartAlone()
         NewLibrary(0, "Harbour Lights")
         Dim local As String = Path.Combine(Path.GetDirectoryName(My.Settings.Workspace), "local.jpg")
         Using picture As New Bitmap(400, 600)
@@ -69,7 +69,7 @@ Public Class PictureTests
                 form.ItemAddImage.PerformClick()
                 Assert.Empty(ProcessSelected(form))
                 Dim folder As String = Path.Combine(My.Settings.Workspace, "data", "Harbour Lights")
-                Assert.Equal(File.ReadAllBytes(local), File.ReadAllBytes(Path.Combine(folder, "poster.jpg")))
+                Assert.NotEqual(File.ReadAllBytes(local), File.ReadAllBytes(Path.Combine(folder, "poster.jpg")))
                 Assert.Equal(File.ReadAllBytes(local), File.ReadAllBytes(Path.Combine(folder, "fanart.jpg")))
             End Sub)
     End Sub

@@ -34,6 +34,12 @@ Public Class ProcessTests
                     Loop
                     Assert.Equal(1920, form.PictureSynopsis.Image.Width)
                 Next
+                ' A record that misses an element keeps what it holds through a scan.
+                data.SelectSingleNode("//item").RemoveChild(data.SelectSingleNode("//item/type"))
+                data.Save(Path.Combine(item, "data.xml"))
+                form.SplitButtonRefresh.PerformClick()
+                WaitFor(form.bgwScanMedias)
+                Assert.Equal("tt9010101", Record("Harbour Lights").SelectSingleNode("//info/imdb").InnerText)
             End Sub)
     End Sub
 

@@ -3,7 +3,7 @@ Public Class RemoteTests
 
     <Fact>
     Public Sub PlayStartsTheSelectedMovieAndStopBringsBackTheMainScreen()
-        NewLibrary(0, "Harbour Lights")
+        Dim library As String = NewLibrary(0, "Harbour Lights")
         My.Settings.UseRemote = True
         My.Settings.DuneIP = "127.0.0.1:" & New Uri(Environment.GetEnvironmentVariable("http_proxy")).Port
         My.Settings.Save()
@@ -20,6 +20,10 @@ Public Class RemoteTests
                 Assert.Equal("smb://player/Library/Harbour Lights/Harbour Lights.mkv", StandIn.LastMediaUrl)
                 form.ButtonStop.PerformClick()
                 WaitFor(form.bgwDuneIP)
+                Assert.Equal("navigator", StandIn.PlayerState)
+                ' With its video gone, Play has nothing to start.
+                File.Delete(Path.Combine(library, "Harbour Lights", "Harbour Lights.mkv"))
+                form.ButtonPlay.PerformClick()
                 Assert.Equal("navigator", StandIn.PlayerState)
             End Sub)
     End Sub

@@ -49,7 +49,7 @@ Public Class SetupTests
 
     <Fact>
     Public Sub TheTemplateShowsItsPreviewAndTheOptionsAreKept()
-        NewLibrary(0)
+        NewLibrary(1)
         RunProgram(
             Sub(form)
                 InSetup(form,
@@ -69,6 +69,8 @@ Public Class SetupTests
         Assert.Equal({1, 1, 1}, {My.Settings.Profile, My.Settings.MedSynopsisRes, My.Settings.Certification})
         Assert.True(My.Settings.UseAAI And My.Settings.IgnoreArticles)
         Assert.Equal("75", My.Settings.JPGQuality)
+        ' The TV shows' folder, which this profile does not list, is kept.
+        Assert.Contains("<type>1</type>", File.ReadAllText(Path.Combine(My.Settings.Workspace, "folders.xml")))
     End Sub
 
     <Fact>

@@ -36,6 +36,12 @@ Public Class ShowTests
                 MakeVideo(Path.Combine(library, "Lantern Coast", "Season 2", "Lantern Coast S02E02.mkv"))
                 Assert.Empty(ProcessSelected(form))
                 Assert.Equal(4, Record("Lantern Coast").SelectNodes("//episode[file]").Count)
+                ' Basic mode with AAI pictures: the folder's settings name the background written.
+                My.Settings.BasicMode = True
+                My.Settings.UseAAI = True
+                Assert.Empty(ProcessSelected(form))
+                Assert.Contains("background_path=background.aai", File.ReadAllText(Path.Combine(library, "dune_folder.txt")))
+                Assert.True(File.Exists(Path.Combine(library, "background.aai")))
             End Sub)
     End Sub
 

@@ -147,9 +147,6 @@ Public Class TmdbHandler
         Add(movie, "type", "movie")
         Add(movie, "id", m.TmdbId)
         Add(movie, "imdb_id", m.ImdbId)
-        ' The change dialog's "tt..." search reads //imdb through Val(), so this one holds the
-        ' digits only ("0133093" → Val → 133093 → "tt0133093").
-        Add(movie, "imdb", m.ImdbId.Substring(If(m.ImdbId.StartsWith("tt", StringComparison.OrdinalIgnoreCase), 2, 0)))
         Add(movie, "url", "http://www.themoviedb.org/movie/" & m.TmdbId)
         Add(movie, "overview", If(String.IsNullOrEmpty(tr.Overview) AndAlso en IsNot Nothing, en.Overview, tr.Overview))
         Add(movie, "votes", m.Votes.ToString(Inv))
