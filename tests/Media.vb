@@ -232,4 +232,34 @@ Friend Module Media
         Return groups
     End Function
 
+    ''' <summary>
+    ''' Runs the program with badge layers at 0,0 in the template: a rating on the movie and show
+    ''' synopsis, a rating and, at 300,0, a resolution on the episode icons; 6.png is red, 7.png blue,
+    ''' 8.png green and 180p.png white. Ratings are written with a decimal comma, as on a German system.
+    ''' </summary>
+    Public Sub RunWithBadges(ByVal check As Action(Of MainForm))
+        Dim template As String = Path.Combine(Path.GetDirectoryName(GetType(MainForm).Assembly.Location), "templates", "Origins")
+        Dim xml As String = File.ReadAllText(Path.Combine(template, "template.xml"))
+        Dim badges As New Dictionary(Of String, Color) From {{"6", Color.Red}, {"7", Color.Blue}, {"8", Color.Lime}, {"180p", Color.White}}
+        Dim number As Globalization.NumberFormatInfo = NumberFormat
+        Dim thumbnail As String = "<image type=""thumbnail"" x=""0"" y=""0"" width=""400"" height=""225""/>"
+        Try
+            File.WriteAllText(Path.Combine(template, "template.xml"), xml.Replace("<image type=""poster""", "<image type=""rating"" x=""0"" y=""0"" width=""100"" height=""100""/><image type=""poster""").Replace(thumbnail, thumbnail & "<image type=""rating"" x=""0"" y=""0"" width=""100"" height=""100""/><image type=""resolution"" x=""300"" y=""0"" width=""100"" height=""100""/>"))
+            For Each badge As KeyValuePair(Of String, Color) In badges
+                Using picture As New Bitmap(100, 100)
+                    Graphics.FromImage(picture).Clear(badge.Value)
+                    picture.Save(Path.Combine(template, badge.Key & ".png"), Imaging.ImageFormat.Png)
+                End Using
+            Next
+            NumberFormat = New Globalization.CultureInfo("de-DE").NumberFormat
+            RunProgram(check)
+        Finally
+            NumberFormat = number
+            File.WriteAllText(Path.Combine(template, "template.xml"), xml)
+            For Each badge As String In badges.Keys
+                File.Delete(Path.Combine(template, badge & ".png"))
+            Next
+        End Try
+    End Sub
+
 End Module

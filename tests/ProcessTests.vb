@@ -87,7 +87,7 @@ Public Class ProcessTests
     <Fact>
     Public Sub ChangeTitlePicksAnotherMovieByTitleOrByImdbId()
         NewLibrary(0, "Harbour Lights")
-        RunProgram(
+        RunWithBadges(
             Sub(form)
                 SelectItems(form)
                 ProcessSelected(form)
@@ -95,6 +95,10 @@ Public Class ProcessTests
                 Assert.Equal("tt9010505", Record("Harbour Lights").SelectSingleNode("//info/imdb").InnerText)
                 ChangeTitle(form, "tt9010202")
                 Assert.Equal("The Glass Orchard", Record("Harbour Lights").SelectSingleNode("//info/title").InnerText)
+                ' Its rating, 6,8, is drawn as 7.
+                Using preview As New Bitmap(Path.Combine(My.Settings.Workspace, "data", "Harbour Lights", "preview.jpg"))
+                    Assert.True(preview.GetPixel(50, 50).B > 200, preview.GetPixel(50, 50).ToString())
+                End Using
             End Sub)
     End Sub
 

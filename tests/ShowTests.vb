@@ -6,7 +6,7 @@ Public Class ShowTests
     <Fact>
     Public Sub ProcessingAShowWritesItsEpisodesPicturesAndInterface()
         NewLibrary(1, FirstEpisodes)
-        RunProgram(
+        RunWithBadges(
             Sub(form)
                 SelectItems(form)
                 Assert.Empty(ProcessSelected(form))
@@ -20,6 +20,10 @@ Public Class ShowTests
                 Dim show As String = Path.Combine(My.Settings.Workspace, "interface", "01", "Lantern Coast")
                 Assert.True(File.Exists(Path.Combine(show, "icon.aai")))
                 Assert.Equal(2, Directory.GetDirectories(show).Length)
+                ' The icon of 1x02, rated 7,9, carries the 8 and the resolution badges.
+                Using icon As Bitmap = AAImageLib.AAI.OpenAAI(Path.Combine(show, "01", "01_002_000", "icon.aai"))
+                    Assert.Equal({Color.Lime.ToArgb(), Color.White.ToArgb()}, {icon.GetPixel(50, 50).ToArgb(), icon.GetPixel(350, 50).ToArgb()})
+                End Using
                 SelectItems(form, "Lantern Coast")
                 form.UpdateStatus()
                 Assert.Contains("3 " & GetString("203") & " " & GetString("204") & " 2 " & GetString("201"), form.RightStatusLabel.Text & form.LeftStatusLabel.Text)
@@ -48,7 +52,7 @@ Public Class ShowTests
     <Fact>
     Public Sub ChangeTitlePicksAnotherShow()
         NewLibrary(1, FirstEpisodes)
-        RunProgram(
+        RunWithBadges(
             Sub(form)
                 SelectItems(form)
                 ProcessSelected(form)
@@ -58,9 +62,13 @@ Public Class ShowTests
                 For Each page As String In Directory.GetFiles(show, "*", SearchOption.AllDirectories)
                     File.SetLastWriteTimeUtc(page, old)
                 Next
-                ChangeTitle(form, "The Quiet Ledger")
-                Assert.Equal("80002", Record("Lantern Coast").SelectSingleNode("//info/id").InnerText)
+                ChangeTitle(form, "Lantern Coast Rescue")
+                Assert.Equal("80003", Record("Lantern Coast").SelectSingleNode("//info/id").InnerText)
                 Assert.All(Directory.GetFiles(show, "*", SearchOption.AllDirectories), Sub(page) Assert.True(File.GetLastWriteTimeUtc(page) > old, page))
+                ' Its rating, 6,9, is drawn as 7.
+                Using preview As New Bitmap(Path.Combine(My.Settings.Workspace, "data", "Lantern Coast", "preview.jpg"))
+                    Assert.True(preview.GetPixel(50, 50).B > 200, preview.GetPixel(50, 50).ToString())
+                End Using
             End Sub)
     End Sub
 
