@@ -31,8 +31,7 @@ Partial Public Class MainForm
                 XmlMovie = XmlGroups.CreateElement("movie")
                 XmlMovie.InnerText = Title
             Else
-                ' The old parent is kept now, because the AppendChild below takes the node out of
-                ' it.
+                ' The old parent marks a movie that already sits in a saga.
                 OldSaga = XmlMovie.ParentNode
             End If
 
@@ -47,18 +46,12 @@ Partial Public Class MainForm
             XmlSaga.AppendChild(XmlSort)
             XmlSaga.AppendChild(XmlPoster)
             XmlSaga.AppendChild(XmlFanart)
-            ' For an existing node, AppendChild moves it out of its old saga rather than copying
-            ' it.
-            XmlSaga.AppendChild(XmlMovie)
-
-            ' As in MoveToSaga, a saga left with other movies gets its covers from the first of them.
-            If Not OldSaga Is Nothing Then
-                If OldSaga.SelectSingleNode("movie") Is Nothing Then
-                    RemoveSaga(OldSaga)
-                Else
-                    If OldSaga.SelectSingleNode("poster").InnerText = XmlMovie.InnerText Then OldSaga.SelectSingleNode("poster").InnerText = OldSaga.SelectSingleNode("movie").InnerText
-                    If OldSaga.SelectSingleNode("fanart").InnerText = XmlMovie.InnerText Then OldSaga.SelectSingleNode("fanart").InnerText = OldSaga.SelectSingleNode("movie").InnerText
-                End If
+            ' An existing node is moved by MoveToSaga, which deletes the old saga once it is left
+            ' with no movies, or else gives it the covers of its first remaining movie.
+            If OldSaga Is Nothing Then
+                XmlSaga.AppendChild(XmlMovie)
+            Else
+                MoveToSaga(XmlSaga, XmlMovie)
             End If
         Catch ex As Exception
 
