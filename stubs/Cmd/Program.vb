@@ -1,5 +1,5 @@
 ' Stand-in for the Windows command interpreter (cmd.exe), written from the program's calls to it in
-' src/ProcessForm.3.vb, made through Microsoft.VisualBasic.Interaction.Shell("cmd /c ...").
+' src/ProcessForm.TVShowInfo.vb, made through Microsoft.VisualBasic.Interaction.Shell("cmd /c ...").
 ' Mono's Shell runs the "cmd" found on PATH and hands it the rest of the line as argv: backslashes
 ' kept, quotes removed, and a redirection ">temp\file.tmp" as one literal argument. Only the forms
 ' the program uses are understood; anything else prints an error to stderr and exits with 1:

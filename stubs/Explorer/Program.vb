@@ -1,5 +1,5 @@
 ' Stand-in for the Windows file manager (explorer.exe), written from the program's calls to it in
-' src/MainForm.8.vb: Process.Start("explorer.exe", folder) for "Open the data folder" and "Open the
+' src/MainForm.Menus.vb: Process.Start("explorer.exe", folder) for "Open the data folder" and "Open the
 ' media folder", where folder is a Windows-style path such as <workspace>\data\<filename>.
 ' It only reports which folder it was asked to open: one line "explorer: open <folder>" on standard
 ' output, and the same line appended to the file named by EXPLORER_LOG when that is set. Exit code 0.

@@ -1,5 +1,5 @@
 ' Stand-in web server for yaDIS's online services, written from the program's callers (see
-' shared notes hosts.md, A5: ProcessForm.2.vb GetAllocine). This file answers api.allocine.fr,
+' shared notes hosts.md, A5: ProcessForm.MovieInfo.vb GetAllocine). This file answers api.allocine.fr,
 ' REST v3, XML only:
 '   /rest/v3/movie?partner={any}&profile=small&format=xml&code={code}
 ' The program passes the Ciné-Passion id as the code, so the code is looked up as a cp id; the

@@ -21,7 +21,7 @@ Public Class Catalogue
     Public ReadOnly Property Pictures As New Dictionary(Of String, CataloguePicture)(StringComparer.OrdinalIgnoreCase)
 
     ' The program turns list URLs into full-size ones by plain string replacement on the whole
-    ' URL (MainForm.6.vb), so a file name holding one of these would be mangled.
+    ' URL (MainForm.Pictures.vb), so a file name holding one of these would be mangled.
     Private Shared ReadOnly ForbiddenInFileNames As String() = {"w92", "w154", "w185", "w300", "w342", "w500", "w780", "original", "preview", "_cache"}
 
     Private Sub New(doc As XmlDocument)

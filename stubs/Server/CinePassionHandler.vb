@@ -1,6 +1,6 @@
 ' Stand-in web server for yaDIS's online services, written from the program's callers (see
-' shared notes hosts.md, A2 and E: ProcessForm.2.vb GetMovie_CP, MainModule.vb CreateMovieXML_CP
-' and EncodeCredentials, ChangeForm.vb, SetupForm.5.vb bgwGetCredits). This file answers
+' shared notes hosts.md, A2 and E: ProcessForm.MovieInfo.vb GetMovie_CP, MainModule.vb CreateMovieXML_CP
+' and EncodeCredentials, ChangeForm.vb, SetupForm.Credits.vb bgwGetCredits). This file answers
 ' passion-xbmc.org, Ciné-Passion scraper API 1, XML only:
 '   /scraper/API/1/Movie.Search/{u64}/{sha}/Title/{L}/XML/{key}/{title}
 '   /scraper/API/1/Movie.Search/{u64}/{sha}/IMDB/{L}/XML/{key}/{imdb number, no "tt"}

@@ -1,5 +1,5 @@
 ' Stand-in web server for yaDIS's online services, written from the program's callers (see
-' shared notes hosts.md, B: MainForm.4.vb bgwDuneIP, MainForm.9.vb remote buttons, SetupForm.3.vb
+' shared notes hosts.md, B: MainForm.WorkersAndMediaList.vb bgwDuneIP, MainForm.Toolbar.vb remote buttons, SetupForm.LoadSave.vb
 ' bgwTest). This file is the Dune HD player's HTTP control. The DuneIP setting names this server
 ' (127.0.0.1:port or localhost:port), so requests come in origin form:
 '   /cgi-bin/do?cmd=nothing                                  → reports the state

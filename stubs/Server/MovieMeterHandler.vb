@@ -1,5 +1,5 @@
 ' Stand-in web server for yaDIS's online services, written from the program's callers (see
-' shared notes hosts.md, A4 and D2: moviemeter.vb, SetupForm.MovieMeters.vb, ProcessForm.2.vb
+' shared notes hosts.md, A4 and D2: moviemeter.vb, ExternalApis.vb, ProcessForm.MovieInfo.vb
 ' GetMovieMeter). This file answers www.moviemeter.nl/ws, an XML-RPC server (POST <methodCall>):
 '   api.startSession(apikey string) → struct {session_key string, valid_till int, disclaimer string}
 '       Always answers, whatever the key: the program retries a failed call without end.

@@ -1,5 +1,5 @@
 ' Stand-in web server for yaDIS's online services, written from the program's callers (see
-' shared notes hosts.md, A3: ProcessForm.2.vb GetOFDB). This file answers ofdbgw.org, XML:
+' shared notes hosts.md, A3: ProcessForm.MovieInfo.vb GetOFDB). This file answers ofdbgw.org, XML:
 '   /imdb2ofdb/{imdb}   (tt0133093, or the digits)  → <resultat><ofdbid>
 '   /movie/{ofdbid}                                   → <resultat><titel>, <beschreibung> ...
 ' Texts are the catalogue's German ones. Every answer is an <ofdbgw> document with a <status>

@@ -1,5 +1,5 @@
 ' Stand-in web server for yaDIS's online services, written from the program's callers (see
-' shared notes hosts.md, A1: ProcessForm.2.vb GetMovie, MainModule.vb CreateMovieXML and
+' shared notes hosts.md, A1: ProcessForm.MovieInfo.vb GetMovie, MainModule.vb CreateMovieXML and
 ' ChangeForm.vb). This file answers api.themoviedb.org, API 2.1, XML only:
 '   /2.1/Movie.search/{lang}/xml/{key}/{title}
 '   /2.1/Movie.imdbLookup/{lang}/xml/{key}/{ttNNNNNNN}

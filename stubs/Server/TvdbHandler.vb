@@ -1,6 +1,6 @@
 ' Stand-in web server for yaDIS's online services, written from the program's callers (see
-' shared notes hosts.md, A6 and A7: ProcessForm.3.vb GetTVShow/UpdateTVShow, MainModule.vb
-' CreateTVShowXML/UpdateTVShowXML, ChangeForm.vb, MainForm.6.vb). This file answers
+' shared notes hosts.md, A6 and A7: ProcessForm.TVShowInfo.vb GetTVShow/UpdateTVShow, MainModule.vb
+' CreateTVShowXML/UpdateTVShowXML, ChangeForm.vb, MainForm.Pictures.vb). This file answers
 ' www.thetvdb.com and thetvdb.com (both hosts answer every path):
 '   /api/GetSeries.php?seriesname={name}&language={lang}
 '       <Data><Series>..</Series>..</Data>, best matches first (same name matching as TMDb's
