@@ -1,5 +1,4 @@
 Imports System.Xml.XPath
-Imports XBMC
 Imports CookComputing.XmlRpc
 
 Public Enum InfoKind As UInteger

@@ -2,7 +2,6 @@ Imports System.IO
 Imports System.Net
 Imports System.Xml
 Imports AAImageLib
-Imports SplitButton.PopupButton
 
 Partial Public Class ProcessForm
     Inherits System.Windows.Forms.Form

@@ -1,6 +1,5 @@
 Imports System.Xml
 Imports System.Xml.XPath
-Imports XBMC
 Imports CookComputing.XmlRpc
 Partial Public Class SetupForm
     Inherits System.Windows.Forms.Form
