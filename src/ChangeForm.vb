@@ -232,9 +232,7 @@ Public Class ChangeForm
         SelectedMedias.Add(SelectedItem, SelectedItem.SelectSingleNode("//item/filename").InnerText, Nothing, Nothing)
 
         File.Delete(DataPath & "\data.xml")
-        Dim diFiles As New DirectoryInfo(DataPath)
-        Dim fiFiles As FileInfo() = diFiles.GetFiles("*.jpg")
-        For Each fiFile As FileInfo In fiFiles
+        For Each fiFile As FileInfo In New DirectoryInfo(DataPath).GetFiles("*.jpg")
             fiFile.Delete()
         Next
 

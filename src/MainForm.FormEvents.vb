@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Xml
-Imports System.Net
 Imports System.Web
 Imports System.Text
 Imports System.ComponentModel
@@ -16,7 +15,6 @@ Partial Public Class MainForm
         Dim Directors, Actors, Countries, Genres, Studios As String
         Dim nodes As Xml.XmlNode
         Dim filepath As String
-        Dim client As New WebClient
 
         ' Exactly one item must be selected, because SelectedItems(0) throws when the selection is
         ' empty.
@@ -204,8 +202,6 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub DisplayMoviePanel()
-        Dim rendering As New XmlDocument
-
         TabControlEdit.SelectedTab = TabControlEdit.TabPages(0)
 
         'Add Media tabpage to the media selection
@@ -264,8 +260,6 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub DisplaySeriesPanel()
-        Dim rendering As New XmlDocument
-
         TabControlEdit.SelectedTab = TabControlEdit.TabPages(0)
 
         'Remove Media tab page if it's in our way

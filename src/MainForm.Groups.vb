@@ -153,7 +153,7 @@ Partial Public Class MainForm
             Dim NewItem As ToolStripMenuItem
             Dim SelectState As Short
             Dim XmlSelection, XmlSelectionNode As XmlNode
-            Dim tmpStr, lastSelectedSaga As String
+            Dim tmpStr As String
             Dim item As ListViewItem
 
             ' Clear list, except of the first three elements
@@ -415,7 +415,6 @@ Partial Public Class MainForm
     '############################
     Private Sub RemoveFromSelection(Selection As XmlNode, Movie As XmlNode)
         Try
-            Dim OldCoverName As String = Movie.InnerText
             Selection.RemoveChild(Movie)
 
             ' A selection is deleted as soon as its last movie is removed.

@@ -61,8 +61,6 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub TabControlEdit_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TabControlEdit.SelectedIndexChanged
         If ListViewMedias.SelectedItems.Count > 0 Then
-            Dim ItemInfo As Xml.XmlElement
-            ItemInfo = ListViewMedias.SelectedItems(0).Tag
             If TabControlEdit.SelectedTab Is PosterTab Then
                 If PanelCovers.Controls.Count < 2 Then
                     StopImageLoading()

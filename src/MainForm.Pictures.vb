@@ -15,7 +15,6 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub LoadCovers()
 
-        Dim Doc As New XmlDocument
         Dim WebClient As New Net.WebClient
         Dim Source As XmlElement
         Dim CachedFile As String
@@ -177,7 +176,6 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub LoadFanarts()
 
-        Dim Doc As New XmlDocument
         Dim WebClient As New Net.WebClient
         Dim Source As XmlElement
         Dim CachedFile As String

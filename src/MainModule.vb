@@ -614,10 +614,9 @@ Module MainModule
                     End If
 
                     'Gets IP address
-                    Dim Host As IPHostEntry = Dns.GetHostEntry(Hostname)
                     ' Only the first address returned by the resolver is used. An unknown host
                     ' throws, and the localized string 31 is returned.
-                    IP = Host.AddressList(0).ToString()
+                    IP = Dns.GetHostEntry(Hostname).AddressList(0).ToString()
 
                     'Create the Dune path
                     DunePath = "smb://" & IP & "/" & ShareName2
@@ -767,7 +766,6 @@ Module MainModule
         Dim bSort As Boolean
         Dim i As Integer, j As Integer, lMin As Integer
         Dim item As Object
-        Dim vTst As String
         Dim vMin As Object, vTest As Object
         Dim bKey As Boolean
 
@@ -801,10 +799,9 @@ Module MainModule
                 item = col(lMin)
                 col.Remove(lMin)
                 If bKey Then
-                    vTst = CStr(CallByName(item, psKeyPropertyName, CallType.Get))
                     ' Adding with Before = i puts the item back at position i and shifts the rest
                     ' one place toward the end.
-                    col.Add(item, vTst, i)
+                    col.Add(item, CStr(CallByName(item, psKeyPropertyName, CallType.Get)), i)
                 Else
                     col.Add(item, , i)
                 End If
@@ -1018,25 +1015,20 @@ Module MainModule
 
         'Handle Blurays, DVDs and Pictures
         If IO.Directory.Exists(FullPath & "\BDMV") Then
-            ' A disc structure is returned as the folder itself rather than its files. Extensions
-            ' is reused only as the one-element result.
-            Extensions = {FullPath & "\BDMV"}
-            Return Extensions
+            ' A disc structure is returned as the folder itself rather than its files.
+            Return {FullPath & "\BDMV"}
         End If
 
         If IO.Directory.Exists(FullPath & "\VIDEO_TS") Then
-            Extensions = {FullPath & "\VIDEO_TS"}
-            Return Extensions
+            Return {FullPath & "\VIDEO_TS"}
         End If
 
         If IO.Directory.Exists(FullPath & "\bdmv") Then
-            Extensions = {FullPath & "\bdmv"}
-            Return Extensions
+            Return {FullPath & "\bdmv"}
         End If
 
         If IO.Directory.Exists(FullPath & "\video_ts") Then
-            Extensions = {FullPath & "\video_ts"}
-            Return Extensions
+            Return {FullPath & "\video_ts"}
         End If
 
         'Handle other files and folders
@@ -1783,10 +1775,9 @@ Module MainModule
 
         'Add info for new episodes
         For Each Stream As Episode In Episodes
-            Dim Key As String = Stream.Key
             ' Only keys not already in the document are added, so an existing episode entry is not
             ' rewritten from the new series file.
-            If XmlInfo.SelectSingleNode("//episode[@key='" & Key & "']") Is Nothing Then
+            If XmlInfo.SelectSingleNode("//episode[@key='" & Stream.Key & "']") Is Nothing Then
                 xmlInfoFile.LoadXml("<episode season='' episode='' key=''><title></title><plot></plot><aired></aired><rating></rating><director></director><image></image><file></file></episode>")
                 Element = xmlInfoFile.DocumentElement
                 Node = Stream.Node

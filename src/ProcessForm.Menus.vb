@@ -99,7 +99,6 @@ Partial Public Class ProcessForm
 
             Dim Reader As StreamReader
             Dim dune_folder As String
-            Dim dune_folder_content As String
 
             If Path.Contains("\00\03") = True Then
                 'append the item entries of an existing dune_folder.txt
@@ -109,8 +108,7 @@ Partial Public Class ProcessForm
                     ' dune_folder is overwritten below with everything after it, so the first line
                     ' of the old file is dropped.
                     dune_folder = Reader.ReadLine
-                    dune_folder_content = Reader.ReadToEnd()
-                    dune_folder = dune_folder_content.TrimEnd(Chr(13), Chr(10))
+                    dune_folder = Reader.ReadToEnd().TrimEnd(Chr(13), Chr(10))
                     Reader.Close()
                     ' Only the text from the first "item.0." onward is kept, with CRLF line breaks
                     ' turned into "|" to match the separators in Content. Without any item entry,
@@ -189,7 +187,6 @@ Partial Public Class ProcessForm
     Private Sub CreateMenuBackground(ByVal Background As String, ByVal SourceNode As XmlNode, ByVal Path As String)
         Dim BackgroundBitmap As New Bitmap(1920, 1080)
         Dim BackgroundGraphics As Graphics = Graphics.FromImage(BackgroundBitmap)
-        Dim F As String
         Dim X, Y, Width, Height As Integer
         Dim TextBrush As SolidBrush
         Dim TextFont As Font
@@ -215,8 +212,7 @@ Partial Public Class ProcessForm
                 Width = CInt(N.Attributes.GetNamedItem("width").Value)
                 Height = CInt(N.Attributes.GetNamedItem("height").Value)
 
-                F = LCase(N.Attributes.GetNamedItem("type").Value)
-                Select Case F
+                Select Case LCase(N.Attributes.GetNamedItem("type").Value)
                     Case "static"
                         Try
                             BackgroundGraphics.DrawImage(Image.FromFile(NativePath(CurrentTemplate.Path & "\" & N.InnerText)), X, Y, Width, Height)
@@ -243,8 +239,7 @@ Partial Public Class ProcessForm
                 TextBrush = New SolidBrush(TextColor.ConvertFromString(N.Attributes.GetNamedItem("color").Value))
                 TextRectangle = New Rectangle(X, Y, Width, Height)
 
-                F = LCase(N.Attributes.GetNamedItem("type").Value)
-                Select Case F
+                Select Case LCase(N.Attributes.GetNamedItem("type").Value)
                     Case "static"
                         Try
                             ' Static text is drawn only when its language attribute, lower-cased,
@@ -281,7 +276,6 @@ Partial Public Class ProcessForm
     Private Sub CreateSagaBackground(ByVal Saga As XmlNode)
         Dim BackgroundBitmap As New Bitmap(1920, 1080)
         Dim BackgroundGraphics As Graphics = Graphics.FromImage(BackgroundBitmap)
-        Dim F As String
         Dim X, Y, Width, Height As Integer
         Dim TextBrush As SolidBrush
         Dim TextFont As Font
@@ -303,8 +297,7 @@ Partial Public Class ProcessForm
                 Width = CInt(N.Attributes.GetNamedItem("width").Value)
                 Height = CInt(N.Attributes.GetNamedItem("height").Value)
 
-                F = LCase(N.Attributes.GetNamedItem("type").Value)
-                Select Case F
+                Select Case LCase(N.Attributes.GetNamedItem("type").Value)
                     Case "static"
                         Try
                             BackgroundGraphics.DrawImage(Image.FromFile(NativePath(CurrentTemplate.Path & "\" & N.InnerText)), X, Y, Width, Height)
@@ -341,8 +334,7 @@ Partial Public Class ProcessForm
                 TextBrush = New SolidBrush(TextColor.ConvertFromString(N.Attributes.GetNamedItem("color").Value))
                 TextRectangle = New Rectangle(X, Y, Width, Height)
 
-                F = LCase(N.Attributes.GetNamedItem("type").Value)
-                Select Case F
+                Select Case LCase(N.Attributes.GetNamedItem("type").Value)
                     Case "static"
                         Try
                             If GetString("0") = LCase(N.Attributes.GetNamedItem("language").Value) Then

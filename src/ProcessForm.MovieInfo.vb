@@ -45,7 +45,7 @@ Partial Public Class ProcessForm
 
     Private Sub GetMovie()
         Dim MyAttributes As XmlAttributeCollection
-        Dim Quality, RemoteFileName, PosterFolder As String
+        Dim RemoteFileName, PosterFolder As String
         Dim MyFileInfo() As FileInfo
         Dim Lang, FilePath, ID As String
         Dim MyXmlNode As XmlNode
@@ -123,8 +123,7 @@ Partial Public Class ProcessForm
                 Dim dir_poster As New DirectoryInfo(FilePath)
                 MyFileInfo = dir_poster.GetFiles(SearchFile & "*cover.jpg")
                 If MyFileInfo.Count = 0 Then
-                    Dim dir_poster2 As New DirectoryInfo(FilePath)
-                    MyFileInfo = dir_poster2.GetFiles(SearchFile & "*poster.jpg")
+                    MyFileInfo = dir_poster.GetFiles(SearchFile & "*poster.jpg")
                 End If
                 If MyFileInfo.Count > 0 Then
                     File.Copy(MyFileInfo.First.FullName, PosterFolder & "\poster.jpg", True)
@@ -133,7 +132,6 @@ Partial Public Class ProcessForm
                         MyXmlNode = MyXml.SelectSingleNode("//*[@size='original' and @type='poster']")
                         MyAttributes = MyXmlNode.Attributes
                         RemoteFileName = MyAttributes.GetNamedItem("url").Value
-                        Quality = RemoteFileName.Substring(RemoteFileName.LastIndexOf("/") + 1)
                         Do While PosterDownload.IsBusy = True
                         Loop
                         PosterDownload.DownloadFileAsync(New Uri(RemoteFileName), PosterFolder & "\poster.jpg")
@@ -152,7 +150,6 @@ Partial Public Class ProcessForm
                         MyXmlNode = MyXml.SelectSingleNode("//*[@size='original' and @type='backdrop']")
                         MyAttributes = MyXmlNode.Attributes
                         RemoteFileName = MyAttributes.GetNamedItem("url").Value
-                        Quality = RemoteFileName.Substring(RemoteFileName.LastIndexOf("/") + 1)
                         Do While FanartDownload.IsBusy = True
                         Loop
                         FanartDownload.DownloadFileAsync(New Uri(RemoteFileName), PosterFolder & "\fanart.jpg")
@@ -167,7 +164,7 @@ Partial Public Class ProcessForm
 
     Private Sub GetMovie_CP()
         Dim MyAttributes As XmlAttributeCollection
-        Dim Quality, RemoteFileName, PosterFolder As String
+        Dim RemoteFileName, PosterFolder As String
         Dim MyFileInfo() As FileInfo
         Dim Lang, FilePath, ID As String
         Dim MyXmlNode As XmlNode
@@ -236,8 +233,7 @@ Partial Public Class ProcessForm
                 Dim dir_poster As New DirectoryInfo(FilePath)
                 MyFileInfo = dir_poster.GetFiles(SearchFile & "*cover.jpg")
                 If MyFileInfo.Count = 0 Then
-                    Dim dir_poster2 As New DirectoryInfo(FilePath)
-                    MyFileInfo = dir_poster2.GetFiles(SearchFile & "*poster.jpg")
+                    MyFileInfo = dir_poster.GetFiles(SearchFile & "*poster.jpg")
                 End If
                 If MyFileInfo.Count > 0 Then
                     File.Copy(MyFileInfo.First.FullName, PosterFolder & "\poster.jpg", True)
@@ -246,7 +242,6 @@ Partial Public Class ProcessForm
                         MyXmlNode = XmlInfo.SelectSingleNode("//*[@size='original' and @type='poster']")
                         MyAttributes = MyXmlNode.Attributes
                         RemoteFileName = MyAttributes.GetNamedItem("url").Value
-                        Quality = RemoteFileName.Substring(RemoteFileName.LastIndexOf("/") + 1)
                         Do While PosterDownload.IsBusy = True
                         Loop
                         PosterDownload.DownloadFileAsync(New Uri(RemoteFileName), PosterFolder & "\poster.jpg")
@@ -268,7 +263,6 @@ Partial Public Class ProcessForm
                         MyXmlNode = XmlInfo.SelectSingleNode("//*[@size='original' and @type='fanart']")
                         MyAttributes = MyXmlNode.Attributes
                         RemoteFileName = MyAttributes.GetNamedItem("url").Value
-                        Quality = RemoteFileName.Substring(RemoteFileName.LastIndexOf("/") + 1)
                         Do While FanartDownload.IsBusy = True
                         Loop
                         FanartDownload.DownloadFileAsync(New Uri(RemoteFileName), PosterFolder & "\fanart.jpg")
@@ -305,7 +299,6 @@ Partial Public Class ProcessForm
         Dim IMDBID, MMovieID As String
         Dim res As CookComputing.XmlRpc.XmlRpcStruct
         Dim MovieMeter As Moviemeter
-        Dim xml As New XmlDocument
 
         MMovieID = ""
         MovieMeter = New Moviemeter
@@ -330,15 +323,13 @@ Partial Public Class ProcessForm
 
     Private Sub GetAllocine()
         Dim doc As New XmlDocument
-        Dim doc2 As New XmlDocument
         Dim myXmlAttribute As XmlAttribute
         Dim ChildNode, ParentNode As XmlNode
-        Dim ImageUrl, actors, MyActor, NewMovieXML As String
+        Dim ImageUrl, actors, MyActor As String
 
         Try
             doc.Load("http://api.allocine.fr/rest/v3/movie?partner=YOUR_PARTNER_ID&profile=small&format=xml&code=" & XmlInfo.SelectSingleNode("//info/id").InnerText)
-            NewMovieXML = doc.InnerXml.Replace("xmlns=""http://www.allocine.net/v6/ns/""", "")
-            doc.LoadXml(NewMovieXML)
+            doc.LoadXml(doc.InnerXml.Replace("xmlns=""http://www.allocine.net/v6/ns/""", ""))
         Catch ex As Exception
             Exit Sub
         End Try

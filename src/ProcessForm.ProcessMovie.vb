@@ -3,7 +3,6 @@ Imports System.Xml
 Imports AAImageLib
 Imports System.Drawing
 Imports System.Drawing.Drawing2D
-Imports System.Drawing.Imaging
 Partial Public Class ProcessForm
     Inherits System.Windows.Forms.Form
 
@@ -14,12 +13,10 @@ Partial Public Class ProcessForm
     ''' status 3 with error 175.
     ''' </summary>
     Private Sub ProcessMovie()
-        Dim XmlTemplate As New XmlDocument 'Contains the template used including style and position data
         Dim ColorConvert As New ColorConverter 'Converts template color values to colors
         Dim TextAlignment As New StringFormat 'Alignment used when drawing text
         Dim TextSize As New SizeF 'Textsize (float) used by measureString
         Dim LangAvailable As Boolean 'True if language is not empty
-        Dim ImageAttr As New ImageAttributes
         UseDuration = True 'uses duration information from XML MediaInfo for use in the timebar in TVIX icons
         Dim Title_old As String
 
@@ -433,7 +430,7 @@ Partial Public Class ProcessForm
                     ' to a whole number.
                     Dim FontObject As New Font(GetFontFamily(TXMLS.Attributes.GetNamedItem("font").Value), CInt(TXMLS.Attributes.GetNamedItem("size").Value), TextStyle)
                     ' ColorConverter accepts color names as well as "#RRGGBB" style values.
-                    Dim FontBrush As New SolidBrush(CType(CType(ColorConvert.ConvertFromString(TXMLS.Attributes.GetNamedItem("color").Value), System.Drawing.Color), System.Drawing.Color))
+                    Dim FontBrush As New SolidBrush(CType(ColorConvert.ConvertFromString(TXMLS.Attributes.GetNamedItem("color").Value), System.Drawing.Color))
                     Dim TextBox As New RectangleF(ImageX, ImageY, ImageWidth, ImageHeight)
                     Select Case LCase(TXMLS.Attributes.GetNamedItem("type").Value)
                         Case "static"
@@ -444,7 +441,7 @@ Partial Public Class ProcessForm
                                 If GetString("0") = LCase(TXMLS.Attributes.GetNamedItem("language").Value) Then
                                     Title_old = ChangeTextCase(TXMLS.InnerText, TextCase)
                                     TextAlignment.Trimming = StringTrimming.EllipsisWord
-                                    GraphicsObject.DrawString(Title_old, FontObject, FontBrush, CType(TextBox, RectangleF), TextAlignment)
+                                    GraphicsObject.DrawString(Title_old, FontObject, FontBrush, TextBox, TextAlignment)
                                 End If
                             Catch ex As Exception
                             End Try
@@ -452,7 +449,7 @@ Partial Public Class ProcessForm
                             Try
                                 Title_old = ChangeTextCase(XmlInfo.SelectSingleNode("//info/title").InnerText, TextCase)
                                 TextAlignment.Trimming = StringTrimming.EllipsisWord
-                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, CType(TextBox, RectangleF), TextAlignment)
+                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, TextBox, TextAlignment)
                             Catch ex As Exception
                             End Try
                         Case "originaltitle"
@@ -475,7 +472,7 @@ Partial Public Class ProcessForm
                                 End Try
                                 If LangAvailable Then
                                     TextAlignment.Trimming = StringTrimming.EllipsisWord
-                                    GraphicsObject.DrawString(Title_old, FontObject, FontBrush, CType(TextBox, RectangleF), TextAlignment)
+                                    GraphicsObject.DrawString(Title_old, FontObject, FontBrush, TextBox, TextAlignment)
                                 End If
                             Catch ex As Exception
                             End Try
@@ -550,7 +547,7 @@ Partial Public Class ProcessForm
                                         ' skipped.
                                         CC = CC - (CC - Title_old.Substring(0, CC).LastIndexOf(S))
                                     End If
-                                    GraphicsObject.DrawString(Title_old.Substring(0, CC), FontObject, FontBrush, CType(TextBox, RectangleF), TextAlignment)
+                                    GraphicsObject.DrawString(Title_old.Substring(0, CC), FontObject, FontBrush, TextBox, TextAlignment)
                                 End If
                             Catch ex As Exception
                             End Try
@@ -558,7 +555,7 @@ Partial Public Class ProcessForm
                             Try
                                 Title_old = XmlInfo.SelectSingleNode("//info/year").InnerText
                                 TextAlignment.Trimming = StringTrimming.EllipsisWord
-                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, CType(TextBox, RectangleF), TextAlignment)
+                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, TextBox, TextAlignment)
                             Catch ex As Exception
                             End Try
                         Case "runtime"
@@ -571,7 +568,7 @@ Partial Public Class ProcessForm
                                 ' one that Val reads as 0, draws nothing.
                                 If TS.Hours + TS.Minutes Then
                                     TextAlignment.Trimming = StringTrimming.EllipsisWord
-                                    GraphicsObject.DrawString(ChangeTextCase(Title_old, TextCase), FontObject, FontBrush, CType(TextBox, RectangleF), TextAlignment)
+                                    GraphicsObject.DrawString(ChangeTextCase(Title_old, TextCase), FontObject, FontBrush, TextBox, TextAlignment)
                                 End If
                             Catch ex As Exception
                             End Try
@@ -579,7 +576,7 @@ Partial Public Class ProcessForm
                             Try
                                 Title_old = XmlInfo.SelectSingleNode("//info/rating").InnerText
                                 TextAlignment.Trimming = StringTrimming.EllipsisWord
-                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, CType(TextBox, RectangleF), TextAlignment)
+                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, TextBox, TextAlignment)
                             Catch ex As Exception
                             End Try
                         Case "director"
@@ -637,7 +634,7 @@ Partial Public Class ProcessForm
                                         ' no separator in the fitting part, nothing is drawn.
                                         CC = CC - (CC - Title_old.Substring(0, CC).LastIndexOf(S))
                                     End If
-                                    GraphicsObject.DrawString(Title_old.Substring(0, CC), FontObject, FontBrush, CType(TextBox, RectangleF), TextAlignment)
+                                    GraphicsObject.DrawString(Title_old.Substring(0, CC), FontObject, FontBrush, TextBox, TextAlignment)
                                 End If
                             Catch ex As Exception
                             End Try
@@ -695,7 +692,7 @@ Partial Public Class ProcessForm
                                         ' the last fitting separator are drawn.
                                         CC = CC - (CC - Title_old.Substring(0, CC).LastIndexOf(S))
                                     End If
-                                    GraphicsObject.DrawString(Title_old.Substring(0, CC), FontObject, FontBrush, CType(TextBox, RectangleF), TextAlignment)
+                                    GraphicsObject.DrawString(Title_old.Substring(0, CC), FontObject, FontBrush, TextBox, TextAlignment)
                                 End If
                             Catch ex As Exception
                             End Try
@@ -703,7 +700,7 @@ Partial Public Class ProcessForm
                             Try
                                 Title_old = ChangeTextCase(XmlInfo.SelectSingleNode("//info/tagline").InnerText, TextCase)
                                 TextAlignment.Trimming = StringTrimming.EllipsisWord
-                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, CType(TextBox, RectangleF), TextAlignment)
+                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, TextBox, TextAlignment)
                             Catch ex As Exception
                             End Try
                         Case "saga"
@@ -713,7 +710,7 @@ Partial Public Class ProcessForm
                                 ' ParentNode and draws nothing.
                                 Title_old = XmlGroups.SelectSingleNode("//saga/movie[.=""" & XmlInfo.SelectSingleNode("//item/filename").InnerText & """]").ParentNode.SelectSingleNode("name").InnerText
                                 TextAlignment.Trimming = StringTrimming.EllipsisWord
-                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, CType(TextBox, RectangleF), TextAlignment)
+                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, TextBox, TextAlignment)
                             Catch ex As Exception
                             End Try
                         Case "cast"
@@ -770,7 +767,7 @@ Partial Public Class ProcessForm
                                         ' the last fitting separator are drawn.
                                         CC = CC - (CC - Title_old.Substring(0, CC).LastIndexOf(S))
                                     End If
-                                    GraphicsObject.DrawString(Title_old.Substring(0, CC), FontObject, FontBrush, CType(TextBox, RectangleF), TextAlignment)
+                                    GraphicsObject.DrawString(Title_old.Substring(0, CC), FontObject, FontBrush, TextBox, TextAlignment)
                                 End If
                             Catch ex As Exception
                             End Try
@@ -825,7 +822,7 @@ Partial Public Class ProcessForm
                         Case "channels"
                             Try
                                 Title_old = XmlInfo.SelectSingleNode("//mediainfo/audio/channels").InnerText
-                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, CType(TextBox, RectangleF), TextAlignment)
+                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, TextBox, TextAlignment)
                             Catch ex As Exception
                             End Try
                         Case "resolution"
@@ -837,19 +834,19 @@ Partial Public Class ProcessForm
                                     If TXMLS.Attributes.GetNamedItem("scantype").Value = "no" Then Title_old = Title_old.TrimEnd("pi".ToCharArray)
                                 Catch ex As Exception
                                 End Try
-                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, CType(TextBox, RectangleF), TextAlignment)
+                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, TextBox, TextAlignment)
                             Catch ex As Exception
                             End Try
                         Case "aspect"
                             Try
                                 Title_old = XmlInfo.SelectSingleNode("//mediainfo/video/aspectratio").InnerText
-                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, CType(TextBox, RectangleF), TextAlignment)
+                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, TextBox, TextAlignment)
                             Catch ex As Exception
                             End Try
                         Case "framerate"
                             Try
                                 Title_old = XmlInfo.SelectSingleNode("//mediainfo/video/framerate").InnerText
-                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, CType(TextBox, RectangleF), TextAlignment)
+                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, TextBox, TextAlignment)
                             Catch ex As Exception
                             End Try
                         Case "frequency"
@@ -869,7 +866,7 @@ Partial Public Class ProcessForm
                                     If Title_old.EndsWith("00") Then Title_old = Title_old.Substring(0, Len(Title_old) - 3) 'Ensure that only 2 zeroes are present at the end
                                 Catch ex As Exception
                                 End Try
-                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, CType(TextBox, RectangleF), TextAlignment)
+                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, TextBox, TextAlignment)
                             Catch ex As Exception
                             End Try
                     End Select
@@ -889,7 +886,7 @@ Partial Public Class ProcessForm
                 Dim ImageSpacing As Integer = X.Attributes.GetNamedItem("spacing").Value
                 X = CurrentTemplate.Xml.SelectSingleNode("//template/movie/synopsis/languages/text")
                 Dim FontObject As New Font(GetFontFamily(X.Attributes.GetNamedItem("font").Value), CInt(X.Attributes.GetNamedItem("size").Value))
-                Dim FontBrush As New SolidBrush(CType(CType(ColorConvert.ConvertFromString(X.Attributes.GetNamedItem("color").Value), System.Drawing.Color), System.Drawing.Color))
+                Dim FontBrush As New SolidBrush(CType(ColorConvert.ConvertFromString(X.Attributes.GetNamedItem("color").Value), System.Drawing.Color))
                 ' Each label is drawn centered in a box the size of the back image, shifted down
                 ' by this offset.
                 Dim LTextOffset As Integer = X.Attributes.GetNamedItem("offset").Value
@@ -930,7 +927,7 @@ Partial Public Class ProcessForm
                             ' Contains and draws nothing. Skipped entries do not use up LCount.
                             If Not ShownLanguages.Contains(S) Then
                                 GraphicsObject.DrawImage(Image.FromFile(NativePath(backimage)), ImageX, ImageY, ImageWidth, ImageHeight)
-                                GraphicsObject.DrawString(S, FontObject, FontBrush, CType(TextBox, RectangleF), TextAlignment)
+                                GraphicsObject.DrawString(S, FontObject, FontBrush, TextBox, TextAlignment)
                                 If LDirection = "vertical" Then
                                     ImageY += ImageSpacing
                                 Else
@@ -971,7 +968,7 @@ Partial Public Class ProcessForm
                             ' instead of "-", which gives the same result for two-character codes.
                             If Not ShownLanguages.Contains(S) Then
                                 GraphicsObject.DrawImage(Image.FromFile(NativePath(backimage)), ImageX, ImageY, ImageWidth, ImageHeight)
-                                GraphicsObject.DrawString(S, FontObject, FontBrush, CType(TextBox, RectangleF), TextAlignment)
+                                GraphicsObject.DrawString(S, FontObject, FontBrush, TextBox, TextAlignment)
                                 If LDirection = "vertical" Then
                                     ImageY += ImageSpacing
                                 Else

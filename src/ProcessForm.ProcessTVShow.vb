@@ -1,8 +1,6 @@
 Imports AAImageLib
 
-Imports System.Net
 Imports System.IO
-Imports System.Drawing.Imaging
 Imports System.Xml
 Imports System.Drawing.Text
 Imports System.Drawing.Drawing2D
@@ -19,7 +17,6 @@ Partial Public Class ProcessForm
 
 #Region "@ PROCESS TV SHOWS"
 
-        Dim MyDate As DateTime
         Dim TitleSize As SizeF
         Dim ImageIcon, ImageBannerOuter, ImageBanner, ImageEpisodeInner, ImageEpisodeOuter, ImageEpisode As Bitmap
         Dim BorderSize, InnerWidth, InnerHeight, TextLength, TextHeight, TextStart As Integer
@@ -27,10 +24,8 @@ Partial Public Class ProcessForm
         Dim TempString, NewFile, VSDString, TextDirection, TextCase, TitleSeparator As String
         Dim grxIconInner, grxEpisodeIcon, grxEpisodeSmallIcon, grxEpisodeInfo, grxEpisodeBackImage As Graphics
         Dim Counter, MaxLines As Integer
-        Dim wbxICON As New WebClient
         Dim myImage As String
         Dim ImageStream As FileStream
-        Dim ImgAttr = New ImageAttributes
         Dim X, Y As Integer
         Dim FontStyle As FontStyle
         Dim LanguageArray() As String
@@ -1081,8 +1076,7 @@ Partial Public Class ProcessForm
                                             ' is drawn with only its case changed. A value CDate
                                             ' cannot parse skips the field.
                                             If GetString("0") = "fr" Then
-                                                MyDate = CDate(EpisodesNode.SelectSingleNode("aired").InnerText)
-                                                TempString = MyDate.ToString("dd-MM-yyyy")
+                                                TempString = CDate(EpisodesNode.SelectSingleNode("aired").InnerText).ToString("dd-MM-yyyy")
                                             Else
                                                 TempString = ChangeTextCase(EpisodesNode.SelectSingleNode("aired").InnerText, TextCase)
                                             End If

@@ -144,10 +144,8 @@ Partial Public Class ProcessForm
 
     Private Sub UpdateTVShow()
 
-        Dim xmlTemp As New XmlDocument
         Dim wci As New WebClient
         Dim showFolder As String = My.Settings.Workspace & "\data\" & XmlInfo.SelectSingleNode("//item/filename").InnerText
-        Dim sName As String = XmlInfo.SelectSingleNode("//item/filename").InnerText
         Dim sID As String
 
         Try
@@ -219,8 +217,6 @@ Partial Public Class ProcessForm
             Dim sourceType As String
 
             Dim MediaInfoXml As String = ""
-
-            Dim TempVideoFile As String = VideoFile
 
             If LCase(VideoFile).EndsWith(".iso") Then
                 UseDuration = False

@@ -217,7 +217,6 @@ Partial Class ProcessForm
         'Objets temporaires
         Dim x As Object
 
-        Dim XmlTempInput As New XmlDocument
         Position = 0
         Episodes = New Collection
         SetTitle("0%")

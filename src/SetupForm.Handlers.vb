@@ -13,7 +13,6 @@ Partial Public Class SetupForm
     Private Sub ButtonSetupOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonSetupOK.Click
         Dim s As String
         Dim node As XmlNode
-        Dim XmlDoc As New XmlDocument
         'Save other settings
         Me.Close()
 
@@ -326,7 +325,6 @@ Partial Public Class SetupForm
     Private Sub ButtonAddFolder_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonAddFolder.Click
         Dim FolderNode, FolderPath, FolderType, FolderDunePath As XmlElement
         Dim NewItem As ListViewItem
-        Dim NewGroup As ListViewGroup
 
         'Fill the AddFolderForm
         AddFolderForm.Text = GetString("86")
@@ -350,9 +348,8 @@ Partial Public Class SetupForm
             If ComboBoxMode.SelectedIndex = 0 And CheckBoxBasicMode.Checked = False Then NewItem.SubItems(1).Text = AddFolderForm.ComboBoxDunePath.Text
             ' The type index is used directly as the group index, so the group order must match
             ' the folder type list order.
-            NewGroup = ListViewMediaFolders.Groups.Item(AddFolderForm.ComboBoxFolderType.SelectedIndex)
             '1: Dedicated movies; 2: Dedicated TV Shows; 3: Music; 4: Top-level movies folder; 5: Top-level TV Shows folder
-            NewItem.Group = NewGroup
+            NewItem.Group = ListViewMediaFolders.Groups.Item(AddFolderForm.ComboBoxFolderType.SelectedIndex)
             FolderNode = Folders.CreateElement("folder")
             FolderPath = Folders.CreateElement("path")
             FolderType = Folders.CreateElement("type")
@@ -373,7 +370,6 @@ Partial Public Class SetupForm
     Private Sub ButtonEditFolder_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonEditFolder.Click
         Dim SelectedItem As ListViewItem
         Dim FolderNode As XmlNode
-        Dim NewGroup As ListViewGroup
 
         ' Requires a selected item; the edit and delete buttons are enabled only while one is
         ' selected.
@@ -401,9 +397,8 @@ Partial Public Class SetupForm
             Else
                 SelectedItem.SubItems(1).Text = ""
             End If
-            NewGroup = ListViewMediaFolders.Groups.Item(CShort(FolderNode.SelectSingleNode("type").InnerText))
             '1: Dedicated movies; 2: Dedicated TV Shows; 3: Music; 4: Top-level movies folder; 5: Top-level TV Shows folder
-            SelectedItem.Group = NewGroup
+            SelectedItem.Group = ListViewMediaFolders.Groups.Item(CShort(FolderNode.SelectSingleNode("type").InnerText))
         End If
 
     End Sub

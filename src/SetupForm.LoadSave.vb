@@ -48,7 +48,6 @@ Partial Public Class SetupForm
     ''' </summary>
     Private Sub LoadFolders()
         Dim item As ListViewItem
-        Dim Group As ListViewGroup
 
         ' Charger la liste des sources
         Folders.Load(My.Settings.Workspace & "\folders.xml")
@@ -69,8 +68,7 @@ Partial Public Class SetupForm
                 If ComboBoxMode.SelectedIndex = 0 And Not CheckBoxBasicMode.Checked Then item.SubItems.Item(1).Text = folder.SelectSingleNode("dunepath").InnerText
                 ' The folder type is used directly as the group index, so every type must be a
                 ' valid index into the list's Groups.
-                Group = ListViewMediaFolders.Groups(CShort(folder.SelectSingleNode("type").InnerText))
-                item.Group = Group
+                item.Group = ListViewMediaFolders.Groups(CShort(folder.SelectSingleNode("type").InnerText))
             End If
         Next
     End Sub
@@ -144,7 +142,6 @@ Partial Public Class SetupForm
     ''' </summary>
     Private Sub SetupForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-        Dim XmlCurrentTemplate As New Xml.XmlDocument
         Dim Selection As XmlNode
         Dim ListIndex As Integer
         Dim ListItem As ListViewItem

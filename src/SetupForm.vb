@@ -122,7 +122,7 @@ Partial Public Class SetupForm
     ''' <summary>
     ''' Both strings start as Nothing, not as an empty string, until something assigns them.
     ''' </summary>
-    Private DuneTestResult, CPTestResult As String
+    Private DuneTestResult As String
     ''' <summary>
     ''' This starts False for each new form.
     ''' </summary>

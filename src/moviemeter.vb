@@ -3,7 +3,6 @@ Imports CookComputing.XmlRpc
 Public Class Moviemeter
     Dim MovieMeterProxy As MovieMeterApi
     Dim ClientProtocol As XmlRpcClientProtocol
-    Dim cdpURL As String
     Public SessionID As String
     Public ApiKey As String = "YOUR_MOVIEMETER_API_KEY"
 
@@ -16,8 +15,7 @@ Public Class Moviemeter
         ' The generated proxy also implements XmlRpcClientProtocol, so this cast exposes its Url.
         ClientProtocol = MovieMeterProxy
         '//Next, we configure the proxy to point toward an URL
-        cdpURL = "http://www.moviemeter.nl/ws"
-        ClientProtocol.Url = cdpURL
+        ClientProtocol.Url = "http://www.moviemeter.nl/ws"
         '//Next, let's get a session_key if nessecary:
         If SessionID Is Nothing Then
             ' A Nothing or blank ApiKey means no session is requested and SessionID stays Nothing.
@@ -37,7 +35,7 @@ Public Class Moviemeter
                 SessionID = SessionKey
             End If
         Else
-            If SessionID.ToString().Trim().Length = 0 Then
+            If SessionID.Trim().Length = 0 Then
                 If (Not ApiKey Is Nothing AndAlso ApiKey.Trim().Length <> 0) Then
                     SessionInfo = MovieMeterProxy.GetSessionInfo(ApiKey)
                     If Not SessionInfo Is Nothing Then
@@ -56,7 +54,7 @@ Public Class Moviemeter
         Dim FilmIDString As String = Nothing
         'ensure sessionid is not nothing
         If SessionID IsNot Nothing Then
-            If SessionID.ToString.Trim.Length = 0 Then
+            If SessionID.Trim.Length = 0 Then
                 GetStarted()
             End If
         Else
@@ -80,7 +78,7 @@ Public Class Moviemeter
         Dim DetailedFilmData As XmlRpcStruct = Nothing
         'ensure sessionid is not nothing
         If SessionID IsNot Nothing Then
-            If SessionID.ToString.Trim.Length = 0 Then
+            If SessionID.Trim.Length = 0 Then
                 GetStarted()
             End If
         Else
