@@ -38,7 +38,7 @@ Public Class ChangeForm
         Dim ListItem As ListViewItem
         Dim SubItem As ListViewItem.ListViewSubItem
         Select Case SelectedItem.SelectSingleNode("//item/type").InnerText
-            Case 0
+            Case MediaType.Movie
                 ListViewResults.LargeImageList = ImageListPoster
                 ListViewResults.TileSize = New Size(660, 128)
                 Select Case My.Settings.MovieDB
@@ -132,7 +132,7 @@ Public Class ChangeForm
                             End Try
                         Next
                 End Select
-            Case 1
+            Case MediaType.TVShow
                 ListViewResults.LargeImageList = ImageListPoster
                 ListViewResults.TileSize = New Size(660, 128)
                 Try
@@ -219,10 +219,10 @@ Public Class ChangeForm
     Private Sub DoChange()
         Close()
 
-        If SelectedItem.SelectSingleNode("//item/type").InnerText = 0 Then ProcessForm.RemoveFromIndex(CType(SelectedItem, XmlElement))
+        If SelectedItem.SelectSingleNode("//item/type").InnerText = MediaType.Movie Then ProcessForm.RemoveFromIndex(CType(SelectedItem, XmlElement))
         ' A TV show's pages are the old show's: its interface folder goes, as when it is deleted,
         ' so that every season and episode page is drawn for the new one.
-        If SelectedItem.SelectSingleNode("//item/type").InnerText = 1 Then
+        If SelectedItem.SelectSingleNode("//item/type").InnerText = MediaType.TVShow Then
             Try : Directory.Delete(My.Settings.Workspace & "\interface\01\" & SelectedItem.SelectSingleNode("//item/filename").InnerText, True) : Catch ex As Exception : End Try
         End If
 
@@ -246,7 +246,7 @@ Public Class ChangeForm
         ProcessForm.LabelCurrentTask.Text = ""
         ProcessForm.ListViewErrors.Items.Clear()
         ProcessForm.Height = 238
-        Task = 1
+        Task = Tasks.Process
         ProcessForm.ShowDialog()
     End Sub
 
@@ -277,7 +277,7 @@ Public Class ChangeForm
     End Sub
 
     Private Sub ButtonSearch_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonSearch.Click
-        If LCase(TextBoxManualSearch.Text).StartsWith("tt") And SelectedItem.SelectSingleNode("//item/type").InnerText = 0 Then
+        If LCase(TextBoxManualSearch.Text).StartsWith("tt") And SelectedItem.SelectSingleNode("//item/type").InnerText = MediaType.Movie Then
             IMDBSearch()
         Else
             Cursor = Cursors.WaitCursor

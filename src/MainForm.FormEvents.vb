@@ -29,7 +29,7 @@ Partial Public Class MainForm
         ' The type text is compared with numbers. Any value other than 0 or 1 skips the info edit
         ' but still downloads fan art.
         Select Case render.SelectSingleNode("//item/type").InnerText
-            Case 0 'Movie
+            Case MediaType.Movie
 
                 ' The skeleton contains every info child that the movie branch below writes to.
                 If ManualEdit Then
@@ -142,7 +142,7 @@ Partial Public Class MainForm
                     End If
                 Next
 
-            Case 1 'TV show
+            Case MediaType.TVShow
 
                 If render.SelectSingleNode("//info") IsNot Nothing Then
 
@@ -331,7 +331,7 @@ Partial Public Class MainForm
         ctrl.Visible = False
         ' Poster panels are 138x180 and banner panels are 312x67. The size follows the same
         ' template test used for downloads.
-        If My.Settings.Type = 0 Then
+        If My.Settings.Type = SettingsType.Movies Then
             ctrl.Size = New Size(138, 180)
         Else
             If CurrentTemplate.Xml.SelectSingleNode("//template/tv/banner") IsNot Nothing Then
@@ -490,7 +490,7 @@ Partial Public Class MainForm
         End If
 
         'Set edit detail page disposition
-        If My.Settings.Type = 0 Then
+        If My.Settings.Type = SettingsType.Movies Then
             DisplayMoviePanel()
         Else
             DisplaySeriesPanel()

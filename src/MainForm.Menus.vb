@@ -160,7 +160,7 @@ Partial Public Class MainForm
                                 ItemToggleCheckState.Enabled = False
                             End If
                             ' Manual edit is offered only for status 3.
-                            If SelectedItemNode.SelectSingleNode("//item/status").InnerText = 3 Then
+                            If SelectedItemNode.SelectSingleNode("//item/status").InnerText = MediaStatus.ToBeRevised Then
                                 ItemManualEdit.Enabled = True
                             Else
                                 ItemManualEdit.Enabled = False

@@ -353,8 +353,8 @@ Partial Public Class MainForm
                         If ((objXmlFolder.SelectSingleNode("//item/folder").InnerText = "no" _
                              And My.Settings.Profile = 0 And Not My.Settings.BasicMode) Or _
                             objXmlFolder.SelectSingleNode("//item/folder").InnerText = "yes") _
-                            AndAlso (objXmlFolder.SelectSingleNode("//item/type").InnerText = 0 Or _
-                                     objXmlFolder.SelectSingleNode("//item/type").InnerText = 1 And _
+                            AndAlso (objXmlFolder.SelectSingleNode("//item/type").InnerText = MediaType.Movie Or _
+                                     objXmlFolder.SelectSingleNode("//item/type").InnerText = MediaType.TVShow And _
                                      My.Settings.Profile = 0) Then
                             Medias.Add(objXmlFolder, objXmlFolder.SelectSingleNode("//item/filename").InnerText, Nothing, Nothing)
                         End If

@@ -373,7 +373,7 @@ Partial Public Class MainForm
             ' episodes. A non-numeric value makes CDbl throw. With no video file found there is
             ' nothing to play, and the test below skips the rest.
             If VideoFiles Is Nothing Then
-            ElseIf CDbl(XmlNodeMedia.SelectSingleNode("//item/type").InnerText) = 0 Then
+            ElseIf CDbl(XmlNodeMedia.SelectSingleNode("//item/type").InnerText) = MediaType.Movie Then
                 'Film
                 MediaLocalUrl = VideoFiles(0)
                 ' Keeps only the file name, e.g. "D:\Movies\Alien\Alien.mkv" gives "Alien.mkv".
@@ -519,7 +519,7 @@ Partial Public Class MainForm
 
         ' Selection and saga filters appear only for type 0, outside basic mode, with profile 0,
         ' and only when groups.xml holds at least one such node.
-        If My.Settings.Type = 0 And My.Settings.BasicMode = False And My.Settings.Profile = 0 Then
+        If My.Settings.Type = SettingsType.Movies And My.Settings.BasicMode = False And My.Settings.Profile = 0 Then
             If XmlGroups.SelectSingleNode("//selection") IsNot Nothing Then
                 ItemSelectionList.Visible = True
             Else
@@ -668,7 +668,7 @@ Partial Public Class MainForm
         ProcessForm.Height = 238
         ' Task and the flags above must be set before ShowDialog, which blocks until processing is
         ' closed.
-        Task = 1
+        Task = Tasks.Process
         ProcessForm.ShowDialog()
 
         ' Details are reloaded only when exactly one item is selected.

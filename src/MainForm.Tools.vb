@@ -102,7 +102,7 @@ Partial Public Class MainForm
                 LeftStatusLabel.Text = ""
             End If
 
-            If My.Settings.Type = 1 Then
+            If My.Settings.Type = SettingsType.Series Then
                 If ListViewMedias.SelectedItems.Count = 1 Then
                     Try
                         node = CType(ListViewMedias.SelectedItems(0).Tag, XmlNode)
@@ -343,10 +343,10 @@ Partial Public Class MainForm
 
             newFileName = My.Settings.Workspace & "\data\" & node.SelectSingleNode("//item/filename").InnerText
 
-            ' The node text is compared with the integers 0 and 1 by implicit conversion.
+            ' The node text is compared with the MediaType values by implicit conversion.
             ' Non-numeric text throws, and the outer catch then clears the whole edit panel.
             Select Case node.SelectSingleNode("//item/type").InnerText
-                Case 0
+                Case MediaType.Movie
                     If node.SelectSingleNode("//info") IsNot Nothing Then
                         TextBoxTitle.Text = node.SelectSingleNode("//info/title").InnerText
                         TextBoxOriginalTitle.Text = node.SelectSingleNode("//info/original_title").InnerText
@@ -406,7 +406,7 @@ Partial Public Class MainForm
                     Else
                         DisableEdit()
                     End If
-                Case 1
+                Case MediaType.TVShow
                     If node.SelectSingleNode("//info") IsNot Nothing Then
                         TextBoxTitle.Text = node.SelectSingleNode("//info/title").InnerText
 

@@ -22,7 +22,7 @@ Partial Public Class MainForm
     Private Sub bgwMoveWorkspace_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bgwMoveWorkspace.RunWorkerCompleted
 
         ActivateControls()
-        If My.Settings.Type = 0 Then
+        If My.Settings.Type = SettingsType.Movies Then
             DisplayMoviePanel()
         Else
             DisplaySeriesPanel()
@@ -68,7 +68,7 @@ Partial Public Class MainForm
                     ' Check if it's part of a 'saga'
                     ' Check for 'selections'
 
-                    Case 0
+                    Case MediaType.Movie
                         Dim XmlNodeSaga As XmlNode
                         ' SelectSingleNode finds only the first saga holding this filename, so one
                         ' pass unlinks it from at most one saga. The filename must not contain a
@@ -98,7 +98,7 @@ Partial Public Class MainForm
 
                     ' Series only lose their interface folder. No saga, selection or index cleanup
                     ' is done for them here.
-                    Case 1
+                    Case MediaType.TVShow
 
                         ' Deleting from interface
 
@@ -248,7 +248,7 @@ Partial Public Class MainForm
 
         ActivateControls()
 
-        If My.Settings.Type = 0 Then
+        If My.Settings.Type = SettingsType.Movies Then
             DisplayMoviePanel()
         Else
             DisplaySeriesPanel()
@@ -295,7 +295,7 @@ Partial Public Class MainForm
 
         ActivateControls()
 
-        If My.Settings.Type = 0 Then
+        If My.Settings.Type = SettingsType.Movies Then
             DisplayMoviePanel()
         Else
             DisplaySeriesPanel()

@@ -510,7 +510,7 @@ Module MainModule
                 SetupForm.PanelTest.Enabled = False
             End If
 
-            If My.Settings.Type = 0 Then
+            If My.Settings.Type = SettingsType.Movies Then
                 MainForm.SplitButtonType.Text = MainForm.ItemMovies.Text
                 MainForm.SplitButtonType.Image = My.Resources.film
             Else

@@ -108,7 +108,7 @@ Partial Public Class ProcessForm
                     ' dune_folder is overwritten below with everything after it, so the first line
                     ' of the old file is dropped.
                     dune_folder = Reader.ReadLine
-                    dune_folder = Reader.ReadToEnd().TrimEnd(Chr(13), Chr(10))
+                    dune_folder = Reader.ReadToEnd().TrimEnd(ControlChars.Cr, ControlChars.Lf)
                     Reader.Close()
                     ' Only the text from the first "item.0." onward is kept, with CRLF line breaks
                     ' turned into "|" to match the separators in Content. Without any item entry,
@@ -117,7 +117,7 @@ Partial Public Class ProcessForm
                     If dune_folder.Contains("item.0.") = True Then
                         ' The leading "|" separates the kept item entries from the last generated
                         ' setting.
-                        dune_folder = "|" & dune_folder.Substring(dune_folder.IndexOf("item.0.")).Replace(Chr(13) & Chr(10), "|")
+                        dune_folder = "|" & dune_folder.Substring(dune_folder.IndexOf("item.0.")).Replace(vbCrLf, "|")
                     Else
                         dune_folder = ""
                     End If

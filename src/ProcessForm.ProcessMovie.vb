@@ -1194,7 +1194,7 @@ Partial Public Class ProcessForm
                     End If
                 End If
                 ' Status 0 is left as is; any positive status becomes 1.
-                If XmlInfo.SelectSingleNode("//item/status").InnerText > 0 Then XmlInfo.SelectSingleNode("//item/status").InnerText = 1
+                If XmlInfo.SelectSingleNode("//item/status").InnerText > 0 Then XmlInfo.SelectSingleNode("//item/status").InnerText = MediaStatus.NotChecked
                 ' An empty date gets today's date, converted to text with the current culture.
                 If XmlInfo.SelectSingleNode("//item/date").InnerText = "" Then XmlInfo.SelectSingleNode("//item/date").InnerText = Date.Today
                 'Reflect the item as correctly processed in the index file
@@ -1204,13 +1204,13 @@ Partial Public Class ProcessForm
                 'Give error
                 DisplayError(XmlInfo.SelectSingleNode("//item/filename").InnerText & "|" & GetString("175"))
                 ' Status 3 marks the item as failed.
-                XmlInfo.SelectSingleNode("//item/status").InnerText = 3
+                XmlInfo.SelectSingleNode("//item/status").InnerText = MediaStatus.ToBeRevised
             End If
 
         Else
             'Give error
             DisplayError(XmlInfo.SelectSingleNode("//item/filename").InnerText & "|" & GetString("174"))
-            XmlInfo.SelectSingleNode("//item/status").InnerText = 3
+            XmlInfo.SelectSingleNode("//item/status").InnerText = MediaStatus.ToBeRevised
         End If
 
     End Sub

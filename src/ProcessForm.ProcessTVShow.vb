@@ -559,7 +559,7 @@ Partial Public Class ProcessForm
                                 ' . ! ? ; : , are removed, then exactly one is added. "He left.She
                                 ' stayed" becomes "He left. She stayed".
                                 TempString = TempString.TrimEnd(vbCr, vbLf)
-                                TempString = TempString.Replace(Chr(10), "")
+                                TempString = TempString.Replace(vbLf, "")
                                 TempString = TempString.Replace(". ", ".")
                                 TempString = TempString.Replace("! ", "!")
                                 TempString = TempString.Replace("? ", "?")
@@ -1088,7 +1088,7 @@ Partial Public Class ProcessForm
                                         Try
                                             TempString = ChangeTextCase(EpisodesNode.SelectSingleNode("plot").InnerText, TextCase)
                                             TempString = TempString.TrimEnd(vbCr, vbLf)
-                                            TempString = TempString.Replace(Chr(10), "")
+                                            TempString = TempString.Replace(vbLf, "")
                                             TempString = TempString.Replace(". ", ".")
                                             TempString = TempString.Replace("! ", "!")
                                             TempString = TempString.Replace("? ", "?")
@@ -1425,17 +1425,17 @@ Partial Public Class ProcessForm
 
                 ' Status is set to 1 only when it was above 0, so a status of 0 is left unchanged.
                 If CDbl(XmlInfo.SelectSingleNode("//item/status").InnerText) > 0 Then
-                    XmlInfo.SelectSingleNode("//item/status").InnerText = 1
+                    XmlInfo.SelectSingleNode("//item/status").InnerText = MediaStatus.NotChecked
                 End If
             Else
                 DisplayError(XmlInfo.SelectSingleNode("//item/filename").InnerText & "|" & GetString("175"))
                 ' Status 3 marks the item failed when a required output file is missing.
-                XmlInfo.SelectSingleNode("//item/status").InnerText = 3
+                XmlInfo.SelectSingleNode("//item/status").InnerText = MediaStatus.ToBeRevised
             End If
         Else
             DisplayError(XmlInfo.SelectSingleNode("//item/filename").InnerText & "|" & GetString("174"))
             ' Status 3 marks the item failed when no show info could be loaded.
-            XmlInfo.SelectSingleNode("//item/status").InnerText = 3
+            XmlInfo.SelectSingleNode("//item/status").InnerText = MediaStatus.ToBeRevised
         End If
 
 #End Region

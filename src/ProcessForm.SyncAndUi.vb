@@ -198,11 +198,11 @@ Partial Public Class ProcessForm
 
         ' ici on doit avoir une liste de medias avec un état (processed ou rien)
         Select Case Task
-            Case 1
+            Case Tasks.Process
                 LabelTopBar.Text = GetString("11")
                 ProgressBarProcess.Style = ProgressBarStyle.Continuous
                 bgwProcessMedias.RunWorkerAsync()
-            Case 2
+            Case Tasks.Export
                 LabelTopBar.Text = GetString("12")
                 ProgressBarProcess.Style = ProgressBarStyle.Marquee
                 bgwExport.RunWorkerAsync()
@@ -227,7 +227,7 @@ Partial Public Class ProcessForm
         EmptyTempFolder()
 
         ' The media list is refreshed only after media processing.
-        If Task = 1 Then
+        If Task = Tasks.Process Then
             MainForm.RefreshMediaList(False)
         End If
 
@@ -236,9 +236,9 @@ Partial Public Class ProcessForm
     Private Sub ButtonProcessCancel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ButtonProcessCancel.Click
 
         Select Case Task
-            Case 1
+            Case Tasks.Process
                 bgwProcessMedias.CancelAsync()
-            Case 2
+            Case Tasks.Export
                 bgwExport.CancelAsync()
         End Select
 

@@ -87,7 +87,7 @@ Public Class SagaForm
     Private Sub ListBoxMembers_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ListBoxMembers.MouseDown
 
         Dim DraggedItem As Integer = ListBoxMembers.IndexFromPoint(e.Location)
-        If DraggedItem <> -1 Then
+        If DraggedItem <> ListBox.NoMatches Then
             ' The drag payload is the source index written as text, and DragDrop reads it back
             ' with CInt.
             ListBoxMembers.DoDragDrop(DraggedItem.ToString(), DragDropEffects.Move)
@@ -112,7 +112,7 @@ Public Class SagaForm
             Dim data As Integer = CInt(e.Data.GetData(DataFormats.Text))
             Dim conPosition As Integer = ListBoxMembers.IndexFromPoint(ListBoxMembers.PointToClient(New Point(e.X, e.Y)))
             ' Drops on the empty area below the last item give -1 and are ignored.
-            If conPosition <> -1 Then
+            If conPosition <> ListBox.NoMatches Then
                 Dim pos As Object
                 ' A move is done by removing and then inserting at the target index, so moving
                 ' index 0 onto index 2 turns A,B,C into B,C,A.

@@ -56,7 +56,7 @@ Partial Public Class SetupForm
             ' And binds tighter than Or, so this reads as mode 0, or any other mode with a folder
             ' of type 0. Or and And do not short-circuit, so "type" is read even in mode 0, and a
             ' folder without it throws there too.
-            If ComboBoxMode.SelectedIndex = 0 Or ComboBoxMode.SelectedIndex > 0 And folder.SelectSingleNode("type").InnerText = 0 Then ' Only category Dune Movies for Multimode
+            If ComboBoxMode.SelectedIndex = 0 Or ComboBoxMode.SelectedIndex > 0 And folder.SelectSingleNode("type").InnerText = MediaType.Movie Then ' Only category Dune Movies for Multimode
                 item = ListViewMediaFolders.Items.Add(folder.SelectSingleNode("path").InnerText)
                 ' The Tag keeps the XmlNode owned by Folders. SaveFolders appends these same nodes
                 ' back after resetting the document, so only folders present in this list, and
@@ -203,7 +203,7 @@ Partial Public Class SetupForm
 
         ' Loads list of genres
         For Each Movie In Medias
-            If Movie.SelectSingleNode("//item/type").InnerText = 0 Then ' Load list of genres only for movies
+            If Movie.SelectSingleNode("//item/type").InnerText = MediaType.Movie Then ' Load list of genres only for movies
                 For Each Genre In Movie.SelectNodes("//genre")
                     If Not (LoadedGenres & "|").Contains("|" & Genre.InnerText & "|") Then
                         LoadedGenres = LoadedGenres & "|" & Genre.InnerText
