@@ -19,7 +19,7 @@ Public Class FormAbout
     Private Sub Link7Zip_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles Link7Zip.LinkClicked
         Process.Start("http://www.7-zip.org/")
     End Sub
-    Private Sub LinkCinePassion_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkTMDB.LinkClicked
+    Private Sub LinkTMDB_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkTMDB.LinkClicked
         Process.Start("http://www.themoviedb.org/")
     End Sub
     Private Sub LinkTVDB_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkTVDB.LinkClicked

@@ -8,27 +8,27 @@ Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
 
     Private Sub ApplyChanges()
-        Dim render As Xml.XmlElement
+        Dim mediaNode As Xml.XmlElement
         Dim datafile As New XmlDocument
         Dim suppfile As New XmlDocument
         Dim item As XmlNode
         Dim Directors, Actors, Countries, Genres, Studios As String
-        Dim nodes As Xml.XmlNode
+        Dim listNode As Xml.XmlNode
         Dim filepath As String
 
         ' Exactly one item must be selected, because SelectedItems(0) throws when the selection is
         ' empty.
-        render = ListViewMedias.SelectedItems(0).Tag
+        mediaNode = ListViewMedias.SelectedItems(0).Tag
         ' The edits go into a separate copy of the selected element. The list item only sees them
         ' when its Tag is replaced further down.
-        datafile.LoadXml("<?xml version='1.0' encoding='utf-8'?>" & render.OuterXml)
+        datafile.LoadXml("<?xml version='1.0' encoding='utf-8'?>" & mediaNode.OuterXml)
         ' Paths starting with "//" search the whole document that owns the node and return the
         ' first match in document order.
-        filepath = My.Settings.Workspace & "\data\" & render.SelectSingleNode("//item/filename").InnerText
+        filepath = My.Settings.Workspace & "\data\" & mediaNode.SelectSingleNode("//item/filename").InnerText
 
         ' The type text is compared with numbers. Any value other than 0 or 1 skips the info edit
         ' but still downloads fan art.
-        Select Case render.SelectSingleNode("//item/type").InnerText
+        Select Case mediaNode.SelectSingleNode("//item/type").InnerText
             Case MediaType.Movie
 
                 ' The skeleton contains every info child that the movie branch below writes to.
@@ -45,7 +45,7 @@ Partial Public Class MainForm
                     'Update index
                     Cursor = Cursors.WaitCursor
                     ' The index entry is removed while the element still holds its old values.
-                    ProcessForm.RemoveFromIndex(render)
+                    ProcessForm.RemoveFromIndex(mediaNode)
                     Cursor = Cursors.Default
 
                     'Save file information
@@ -58,47 +58,47 @@ Partial Public Class MainForm
                     datafile.SelectSingleNode("//info/rating").InnerText = TextBoxRating.Text
                     datafile.SelectSingleNode("//info/certification").InnerText = TextBoxCertification.Text
 
-                    nodes = datafile.SelectSingleNode("//info/actors")
+                    listNode = datafile.SelectSingleNode("//info/actors")
                     ' RemoveAll drops the attributes of the container as well as its children.
-                    nodes.RemoveAll()
+                    listNode.RemoveAll()
                     ' Split on an empty box gives one empty string, so an empty field leaves one
                     ' empty element. Example: "A, B" becomes <actor>A</actor><actor>B</actor>.
                     For Each Actors In Split(TextBoxCast.Text, ",")
                         item = datafile.CreateNode(XmlNodeType.Element, "actor", "")
                         item.InnerText = Actors.Trim
-                        nodes.AppendChild(item)
+                        listNode.AppendChild(item)
                     Next
 
-                    nodes = datafile.SelectSingleNode("//info/directors")
-                    nodes.RemoveAll()
+                    listNode = datafile.SelectSingleNode("//info/directors")
+                    listNode.RemoveAll()
                     For Each Directors In Split(TextBoxDirector.Text, ",")
                         item = datafile.CreateNode(XmlNodeType.Element, "director", "")
                         item.InnerText = Directors.Trim
-                        nodes.AppendChild(item)
+                        listNode.AppendChild(item)
                     Next
 
-                    nodes = datafile.SelectSingleNode("//info/countries")
-                    nodes.RemoveAll()
+                    listNode = datafile.SelectSingleNode("//info/countries")
+                    listNode.RemoveAll()
                     For Each Countries In Split(TextBoxCountries.Text, ",")
                         item = datafile.CreateNode(XmlNodeType.Element, "country", "")
                         item.InnerText = Countries.Trim
-                        nodes.AppendChild(item)
+                        listNode.AppendChild(item)
                     Next
 
-                    nodes = datafile.SelectSingleNode("//info/genres")
-                    nodes.RemoveAll()
+                    listNode = datafile.SelectSingleNode("//info/genres")
+                    listNode.RemoveAll()
                     For Each Genres In Split(TextBoxGenres.Text, ",")
                         item = datafile.CreateNode(XmlNodeType.Element, "genre", "")
                         item.InnerText = Genres.Trim
-                        nodes.AppendChild(item)
+                        listNode.AppendChild(item)
                     Next
 
-                    nodes = datafile.SelectSingleNode("//info/studios")
-                    nodes.RemoveAll()
+                    listNode = datafile.SelectSingleNode("//info/studios")
+                    listNode.RemoveAll()
                     For Each Studios In Split(TextBoxStudio.Text, ",")
                         item = datafile.CreateNode(XmlNodeType.Element, "studio", "")
                         item.InnerText = Studios.Trim
-                        nodes.AppendChild(item)
+                        listNode.AppendChild(item)
                     Next
 
                     datafile.SelectSingleNode("//info/tagline").InnerText = TextBoxTagLine.Text
@@ -144,7 +144,7 @@ Partial Public Class MainForm
 
             Case MediaType.TVShow
 
-                If render.SelectSingleNode("//info") IsNot Nothing Then
+                If mediaNode.SelectSingleNode("//info") IsNot Nothing Then
 
                     'Save file information
                     datafile.SelectSingleNode("//info/title").InnerText = TextBoxTitle.Text
@@ -153,20 +153,20 @@ Partial Public Class MainForm
                     datafile.SelectSingleNode("//info/network").InnerText = TextBoxStudio.Text
                     datafile.SelectSingleNode("//info/plot").InnerText = TextBoxSynopsis.Text
 
-                    nodes = datafile.SelectSingleNode("//info/actors")
-                    nodes.RemoveAll()
+                    listNode = datafile.SelectSingleNode("//info/actors")
+                    listNode.RemoveAll()
                     For Each Actors In Split(TextBoxCast.Text, ",")
                         item = datafile.CreateNode(XmlNodeType.Element, "actor", "")
                         item.InnerText = Actors.Trim
-                        nodes.AppendChild(item)
+                        listNode.AppendChild(item)
                     Next
 
-                    nodes = datafile.SelectSingleNode("//info/genres")
-                    nodes.RemoveAll()
+                    listNode = datafile.SelectSingleNode("//info/genres")
+                    listNode.RemoveAll()
                     For Each Genres In Split(TextBoxGenres.Text, ",")
                         item = datafile.CreateNode(XmlNodeType.Element, "genre", "")
                         item.InnerText = Genres.Trim
-                        nodes.AppendChild(item)
+                        listNode.AppendChild(item)
                     Next
 
                     'Add updated informations to listview item
@@ -360,7 +360,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub SyncWorkspace(ByVal srcDir As DirectoryInfo, ByVal dstDir As DirectoryInfo)
-        Dim di As IDictionary, fsi As FileSystemInfo, fsidst As FileSystemInfo, de As DictionaryEntry
+        Dim dstByName As IDictionary, fsi As FileSystemInfo, fsidst As FileSystemInfo, de As DictionaryEntry
         Dim fi As FileInfo, di2 As DirectoryInfo, dstPath As String
         Dim destinationFileExists As Boolean, contentMismatch As Boolean
         Dim difference As Integer
@@ -373,11 +373,11 @@ Partial Public Class MainForm
         Dim srcSubs As FileSystemInfo() = srcDir.GetFileSystemInfos()
         Dim dstSubs As FileSystemInfo() = dstDir.GetFileSystemInfos()
 
-        di = New Specialized.HybridDictionary()
+        dstByName = New Specialized.HybridDictionary()
 
         ' Destination entries are keyed by exact name and compared against source names below.
         For Each fsi In dstSubs
-            di(fsi.Name) = fsi
+            dstByName(fsi.Name) = fsi
         Next fsi
 
         For Each fsi In srcSubs
@@ -385,9 +385,9 @@ Partial Public Class MainForm
                 destinationFileExists = False
                 contentMismatch = False
                 fsidst = Nothing
-                If di.Contains(fsi.Name) Then
+                If dstByName.Contains(fsi.Name) Then
                     destinationFileExists = True
-                    fsidst = DirectCast(di(fsi.Name), FileSystemInfo)
+                    fsidst = DirectCast(dstByName(fsi.Name), FileSystemInfo)
                     ' Fix truncates toward zero and the sign is ignored, so a copy happens when
                     ' either side is at least one whole second newer. Example: destination
                     ' 12:00:00.7 and source 12:00:00.2 give 0.5, which becomes 0, so nothing is
@@ -396,7 +396,7 @@ Partial Public Class MainForm
                     If difference <> 0 Then contentMismatch = True
                     ' Each matched name is taken out of the dictionary. Whatever is left after
                     ' this loop exists only in the destination and is deleted below.
-                    di.Remove(fsi.Name)
+                    dstByName.Remove(fsi.Name)
                 End If
 
                 If Not destinationFileExists Or contentMismatch Then
@@ -416,12 +416,12 @@ Partial Public Class MainForm
                 SyncWorkspace(DirectCast(fsi, DirectoryInfo), New DirectoryInfo(dstPath & "\" & fsi.Name))
                 ' Subfolders are removed from the dictionary as well, after recursing, so a folder
                 ' that is still in the source is never deleted.
-                di.Remove(fsi.Name)
+                dstByName.Remove(fsi.Name)
             End If
         Next fsi
 
         ' Delete the cache files/folders for the deleted files/folders...
-        For Each de In di
+        For Each de In dstByName
             If TypeOf de.Value Is FileInfo Then
                 fi = DirectCast(de.Value, FileInfo)
                 Try
@@ -483,7 +483,7 @@ Partial Public Class MainForm
     ''' <summary>
     ''' This runs on Shown, so the layout is set once, before the first refresh.
     ''' </summary>
-    Private Sub MainForm_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+    Private Sub MainForm_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
 
         If My.Settings.MovieDB = 1 Then
             SetupForm.bgwGetCredits.RunWorkerAsync({SetupForm.TextBoxUser.Text, SetupForm.TextBoxPassword.Text})
@@ -595,7 +595,7 @@ Partial Public Class MainForm
     ''' </summary>
     Public Sub ListViewMedias_MouseUp(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListViewMedias.MouseUp
 
-        Dim render As Xml.XmlElement
+        Dim mediaNode As Xml.XmlElement
         Dim item As ListViewItem
 
         ' Selection changes are ignored while the delete worker runs.
@@ -618,7 +618,7 @@ Partial Public Class MainForm
         End If
 
         item = ListViewMedias.SelectedItems(0)
-        render = item.Tag
+        mediaNode = item.Tag
 
         'Check current media status
         Select Case item.StateImageIndex
@@ -627,7 +627,7 @@ Partial Public Class MainForm
                 'If media are ready to be created
                 DisableEdit()
                 SplitButtonProcess.Enabled = False
-                Try : PictureSynopsis.ImageLocation = NativePath(My.Settings.Workspace & "\data\" & render.SelectSingleNode("//item/filename").InnerText & "\preview.jpg") : Catch ex As Exception : End Try
+                Try : PictureSynopsis.ImageLocation = NativePath(My.Settings.Workspace & "\data\" & mediaNode.SelectSingleNode("//item/filename").InnerText & "\preview.jpg") : Catch ex As Exception : End Try
             Case ProcessStatus.NoInformation
                 'If media data not found
                 DisableEdit()
@@ -637,14 +637,14 @@ Partial Public Class MainForm
                 'For all the good datas, enable edit controls
                 EnableEdit()
                 SplitButtonProcess.Enabled = True
-                Try : PictureSynopsis.ImageLocation = NativePath(My.Settings.Workspace & "\data\" & render.SelectSingleNode("//item/filename").InnerText & "\preview.jpg") : Catch ex As Exception : End Try
+                Try : PictureSynopsis.ImageLocation = NativePath(My.Settings.Workspace & "\data\" & mediaNode.SelectSingleNode("//item/filename").InnerText & "\preview.jpg") : Catch ex As Exception : End Try
         End Select
 
     End Sub
 
     Private Sub ListViewMedias_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ListViewMedias.KeyUp
 
-        Dim render As Xml.XmlElement
+        Dim mediaNode As Xml.XmlElement
         Dim item As ListViewItem
 
         'Check how many medias are selected
@@ -664,7 +664,7 @@ Partial Public Class MainForm
         End If
 
         item = ListViewMedias.SelectedItems(0)
-        render = item.Tag
+        mediaNode = item.Tag
 
         'Check current media status
         Select Case item.StateImageIndex
@@ -672,7 +672,7 @@ Partial Public Class MainForm
                 'If media are ready to be created
                 DisableEdit()
                 SplitButtonProcess.Enabled = False
-                Try : PictureSynopsis.ImageLocation = NativePath(My.Settings.Workspace & "\data\" & render.SelectSingleNode("//item/filename").InnerText & "\preview.jpg") : Catch ex As Exception : End Try
+                Try : PictureSynopsis.ImageLocation = NativePath(My.Settings.Workspace & "\data\" & mediaNode.SelectSingleNode("//item/filename").InnerText & "\preview.jpg") : Catch ex As Exception : End Try
             Case ProcessStatus.NoInformation
                 'If media data not found
                 DisableEdit()
@@ -682,7 +682,7 @@ Partial Public Class MainForm
                 'For all the good datas, enable edit controls
                 EnableEdit()
                 SplitButtonProcess.Enabled = True
-                Try : PictureSynopsis.ImageLocation = NativePath(My.Settings.Workspace & "\data\" & render.SelectSingleNode("//item/filename").InnerText & "\preview.jpg") : Catch ex As Exception : End Try
+                Try : PictureSynopsis.ImageLocation = NativePath(My.Settings.Workspace & "\data\" & mediaNode.SelectSingleNode("//item/filename").InnerText & "\preview.jpg") : Catch ex As Exception : End Try
         End Select
 
     End Sub

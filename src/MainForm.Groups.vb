@@ -320,15 +320,15 @@ Partial Public Class MainForm
         Try
             ' Chr(34) is the double quote. Names are placed between double quotes in the XPath
             ' lookups here.
-            Dim ForbbidenChar() As String = {"\", "/", ":", "*", "?", Chr(34), "<", ">", "|", "&"}
+            Dim ForbiddenChars() As String = {"\", "/", ":", "*", "?", Chr(34), "<", ">", "|", "&"}
             Dim XmlSelection As XmlNode
-            Dim Selection As Char
+            Dim ForbiddenChar As Char
             Dim item As ListViewItem
 
             If e.KeyCode = Keys.Return Then 'If press enter
                 If TextBoxNewSelection.Text <> "" Then
-                    For Each Selection In ForbbidenChar
-                        If TextBoxNewSelection.Text.Contains(Selection) Then
+                    For Each ForbiddenChar In ForbiddenChars
+                        If TextBoxNewSelection.Text.Contains(ForbiddenChar) Then
                             MessageBox.Show(GetString("190") & ":" & vbCrLf & vbCrLf & _
                                     "    \ / : * ? "" < > | &", GetString("139") & " !", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                             Exit Sub

@@ -432,9 +432,9 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub PreviewBanner(ByVal sender As Object, ByVal e As EventArgs)
-        Dim Cover As PictureBox = sender
+        Dim Banner As PictureBox = sender
 
-        ImageForm.PicturePreview.ImageLocation = Cover.Tag
+        ImageForm.PicturePreview.ImageLocation = Banner.Tag
         ' Banner previews use a fixed 788 x 192 size and do not depend on the screen.
         ImageForm.Height = 192
         ImageForm.Width = 788

@@ -20,16 +20,16 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub bgwScanMedias_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bgwScanMedias.DoWork
         Dim objXmlItem As New XmlDocument
-        Dim objXmlTVdata As New XmlDocument
-        Dim xmlf As New XmlDocument
-        Dim objXmlFolder As XmlElement
+        Dim objXmlMovie As New XmlDocument
+        Dim xmlFolders As New XmlDocument
+        Dim objXmlElement As XmlElement
         Dim objFolder As Object
-        Dim folfct As String
-        Dim defpath As String
+        Dim folderPath As String
+        Dim dunePath As String
         Dim selname As String
         Dim foldername As String
-        Dim custfct As String
-        Dim files As String() = {".iso", ".mkv", ".mk3d", ".ts", ".ps", ".mpg", ".mpeg", ".m2ts", ".mts", _
+        Dim videoExtension As String
+        Dim videoExtensions As String() = {".iso", ".mkv", ".mk3d", ".ts", ".ps", ".mpg", ".mpeg", ".m2ts", ".mts", _
                                ".vob", ".avi", ".mov", ".m4v", ".mp4", ".qt", ".asf", ".wmv", ".divx", _
                                ".ogg", ".ogm", ".ogv", ".img"}
 
@@ -50,17 +50,17 @@ Partial Public Class MainForm
         ' Without a readable folders.xml the scan stops here, leaving Medias and groups.xml
         ' untouched. RunWorkerCompleted still runs and refreshes the view.
         Try
-            xmlf.Load(My.Settings.Workspace & "\folders.xml")
+            xmlFolders.Load(My.Settings.Workspace & "\folders.xml")
         Catch ex As Exception
             Return
         End Try
 
         ' Each folder entry needs path, dunepath and type elements. These lookups sit outside any
         ' Try, so a missing one ends the whole scan.
-        For Each objFolder In xmlf.GetElementsByTagName("folder")
-            folfct = objFolder.SelectSingleNode("path").InnerText
-            defpath = objFolder.SelectSingleNode("dunepath").InnerText
-            Dim objParentDir As New DirectoryInfo(folfct)
+        For Each objFolder In xmlFolders.GetElementsByTagName("folder")
+            folderPath = objFolder.SelectSingleNode("path").InnerText
+            dunePath = objFolder.SelectSingleNode("dunepath").InnerText
+            Dim objParentDir As New DirectoryInfo(folderPath)
 
             ' A configured folder that is absent is skipped. Its existing records stay on disk and
             ' are marked status 2 in the rebuild below.
@@ -83,9 +83,9 @@ Partial Public Class MainForm
                                 ' document, then imported as a copy.
                                 If File.Exists(My.Settings.Workspace & "\data\" & objChildDir.Name & "\item.xml") Then
                                     objXmlItem.Load(My.Settings.Workspace & "\data\" & objChildDir.Name & "\item.xml")
-                                    objXmlFolder = objXmlItem.DocumentElement
+                                    objXmlElement = objXmlItem.DocumentElement
                                     objXmlItem.LoadXml("<?xml version='1.0' encoding='utf-8'?><data></data>")
-                                    objXmlItem.DocumentElement.AppendChild(objXmlItem.ImportNode(objXmlFolder, True))
+                                    objXmlItem.DocumentElement.AppendChild(objXmlItem.ImportNode(objXmlElement, True))
                                     File.Delete(My.Settings.Workspace & "\data\" & objChildDir.Name & "\item.xml")
                                 Else
                                     objXmlItem.LoadXml("<?xml version='1.0' encoding='utf-8'?>" & _
@@ -102,15 +102,15 @@ Partial Public Class MainForm
                                         "</item>" & _
                                     "</data>")
                                     objXmlItem.SelectSingleNode("//item/filename").InnerText = objChildDir.Name
-                                    objXmlItem.SelectSingleNode("//item/path").InnerText = folfct
-                                    objXmlItem.SelectSingleNode("//item/dunepath").InnerText = defpath
+                                    objXmlItem.SelectSingleNode("//item/path").InnerText = folderPath
+                                    objXmlItem.SelectSingleNode("//item/dunepath").InnerText = dunePath
                                     objXmlItem.SelectSingleNode("//item/type").InnerText = objFolder.SelectSingleNode("type").InnerText
                                 End If
                                 ' A leftover movie.xml is converted and appended beside item. It
                                 ' is deleted afterwards so the conversion happens only once.
                                 If File.Exists(My.Settings.Workspace & "\data\" & objChildDir.Name & "\movie.xml") Then
-                                    objXmlTVdata.Load(My.Settings.Workspace & "\data\" & objChildDir.Name & "\movie.xml")
-                                    objXmlItem.DocumentElement.AppendChild(objXmlItem.ImportNode(CreateMovieXML(objXmlTVdata), True))
+                                    objXmlMovie.Load(My.Settings.Workspace & "\data\" & objChildDir.Name & "\movie.xml")
+                                    objXmlItem.DocumentElement.AppendChild(objXmlItem.ImportNode(CreateMovieXML(objXmlMovie), True))
                                     File.Delete(My.Settings.Workspace & "\data\" & objChildDir.Name & "\movie.xml")
                                 End If
                                 ' A leftover tv.xml resets status to 3, and both tv.xml and
@@ -146,9 +146,9 @@ Partial Public Class MainForm
                                 ' entry to the automatic selection, and the element is then
                                 ' removed whatever its value. New records carry "no" and lose the
                                 ' element on their next scan.
-                                objXmlFolder = objXmlItem.SelectSingleNode("//item/selection")
-                                If objXmlFolder IsNot Nothing Then
-                                    If objXmlFolder.InnerText = "yes" Then
+                                objXmlElement = objXmlItem.SelectSingleNode("//item/selection")
+                                If objXmlElement IsNot Nothing Then
+                                    If objXmlElement.InnerText = "yes" Then
                                         selname = My.Settings.AutoSelectName
                                         ' An empty AutoSelectName falls back to the localized
                                         ' string 41.
@@ -165,7 +165,7 @@ Partial Public Class MainForm
                                                            objXmlItem.SelectSingleNode("//item/filename").InnerText)
                                         End If
                                     End If
-                                    objXmlItem.SelectSingleNode("//item").RemoveChild(objXmlFolder)
+                                    objXmlItem.SelectSingleNode("//item").RemoveChild(objXmlElement)
                                 End If
                                 Thread.Sleep(1)
                                 objXmlItem.Save(My.Settings.Workspace & "\data\" & objChildDir.Name & "\data.xml")
@@ -189,8 +189,8 @@ Partial Public Class MainForm
                             "</item>" & _
                         "</data>")
                         objXmlItem.SelectSingleNode("//item/filename").InnerText = objChildDir.Name
-                        objXmlItem.SelectSingleNode("//item/path").InnerText = folfct
-                        objXmlItem.SelectSingleNode("//item/dunepath").InnerText = defpath
+                        objXmlItem.SelectSingleNode("//item/path").InnerText = folderPath
+                        objXmlItem.SelectSingleNode("//item/dunepath").InnerText = dunePath
                         objXmlItem.SelectSingleNode("//item/type").InnerText = objFolder.SelectSingleNode("type").InnerText
                         Thread.Sleep(1)
                         objXmlItem.Save(My.Settings.Workspace & "\data\" & objChildDir.Name & "\data.xml")
@@ -210,16 +210,16 @@ Partial Public Class MainForm
                             If Not ((objChildFile.Attributes And FileAttributes.System) = FileAttributes.System) _
                             And Not ((objChildFile.Attributes And FileAttributes.Hidden) = FileAttributes.Hidden) _
                             And Not objChildFile.Name.Contains("~") And Not objChildFile.Name.StartsWith("_") Then
-                                For Each custfct In files
+                                For Each videoExtension In videoExtensions
                                     ' The lowercased extension must equal a listed entry.
-                                    If custfct = LCase(objChildFile.Extension) Then
+                                    If videoExtension = LCase(objChildFile.Extension) Then
                                         If Not File.Exists(My.Settings.Workspace & "\data\" & objChildFile.Name & "\data.xml") Then
                                             Directory.CreateDirectory(My.Settings.Workspace & "\data\" & objChildFile.Name)
                                             If File.Exists(My.Settings.Workspace & "\data\" & objChildFile.Name & "\item.xml") Then
                                                 objXmlItem.Load(My.Settings.Workspace & "\data\" & objChildFile.Name & "\item.xml")
-                                                objXmlFolder = objXmlItem.DocumentElement
+                                                objXmlElement = objXmlItem.DocumentElement
                                                 objXmlItem.LoadXml("<?xml version='1.0' encoding='utf-8'?><data></data>")
-                                                objXmlItem.DocumentElement.AppendChild(objXmlItem.ImportNode(objXmlFolder, True))
+                                                objXmlItem.DocumentElement.AppendChild(objXmlItem.ImportNode(objXmlElement, True))
                                                 File.Delete(My.Settings.Workspace & "\data\" & objChildFile.Name & "\item.xml")
                                             Else
                                                 ' folder is "no" here, which marks the record as a
@@ -238,13 +238,13 @@ Partial Public Class MainForm
                                                     "</item>" & _
                                                 "</data>")
                                                 objXmlItem.SelectSingleNode("//item/filename").InnerText = objChildFile.Name
-                                                objXmlItem.SelectSingleNode("//item/path").InnerText = folfct
-                                                objXmlItem.SelectSingleNode("//item/dunepath").InnerText = defpath
+                                                objXmlItem.SelectSingleNode("//item/path").InnerText = folderPath
+                                                objXmlItem.SelectSingleNode("//item/dunepath").InnerText = dunePath
                                                 objXmlItem.SelectSingleNode("//item/type").InnerText = objFolder.SelectSingleNode("type").InnerText
                                             End If
                                             If File.Exists(My.Settings.Workspace & "\data\" & objChildFile.Name & "\movie.xml") Then
-                                                objXmlTVdata.Load(My.Settings.Workspace & "\data\" & objChildFile.Name & "\movie.xml")
-                                                objXmlItem.DocumentElement.AppendChild(objXmlItem.ImportNode(CreateMovieXML(objXmlTVdata), True))
+                                                objXmlMovie.Load(My.Settings.Workspace & "\data\" & objChildFile.Name & "\movie.xml")
+                                                objXmlItem.DocumentElement.AppendChild(objXmlItem.ImportNode(CreateMovieXML(objXmlMovie), True))
                                                 File.Delete(My.Settings.Workspace & "\data\" & objChildFile.Name & "\movie.xml")
                                             End If
                                             Thread.Sleep(1)
@@ -269,9 +269,9 @@ Partial Public Class MainForm
                                                 objXmlItem.SelectSingleNode("//item/status").InnerText = "3"
                                             End If
 
-                                            objXmlFolder = objXmlItem.SelectSingleNode("//item/selection")
-                                            If objXmlFolder IsNot Nothing Then
-                                                If objXmlFolder.InnerText = "yes" Then
+                                            objXmlElement = objXmlItem.SelectSingleNode("//item/selection")
+                                            If objXmlElement IsNot Nothing Then
+                                                If objXmlElement.InnerText = "yes" Then
                                                     selname = My.Settings.AutoSelectName
                                                     If selname = "" Then
                                                         selname = GetString("41")
@@ -283,7 +283,7 @@ Partial Public Class MainForm
                                                                        objXmlItem.SelectSingleNode("//item/filename").InnerText)
                                                     End If
                                                 End If
-                                                objXmlItem.SelectSingleNode("//item").RemoveChild(objXmlFolder)
+                                                objXmlItem.SelectSingleNode("//item").RemoveChild(objXmlElement)
                                             End If
                                             Thread.Sleep(1)
                                             objXmlItem.Save(My.Settings.Workspace & "\data\" & objChildFile.Name & "\data.xml")
@@ -310,8 +310,8 @@ Partial Public Class MainForm
                                 "</item>" & _
                             "</data>")
                             objXmlItem.SelectSingleNode("//item/filename").InnerText = objChildFile.Name
-                            objXmlItem.SelectSingleNode("//item/path").InnerText = folfct
-                            objXmlItem.SelectSingleNode("//item/dunepath").InnerText = defpath
+                            objXmlItem.SelectSingleNode("//item/path").InnerText = folderPath
+                            objXmlItem.SelectSingleNode("//item/dunepath").InnerText = dunePath
                             objXmlItem.SelectSingleNode("//item/type").InnerText = objFolder.SelectSingleNode("type").InnerText
                             Thread.Sleep(1)
                             objXmlItem.Save(My.Settings.Workspace & "\data\" & objChildFile.Name & "\data.xml")
@@ -335,28 +335,28 @@ Partial Public Class MainForm
             Try
                 If File.Exists(childDir.FullName & "\data.xml") Then
                     objXmlItem.Load(childDir.FullName & "\data.xml")
-                    objXmlFolder = objXmlItem.DocumentElement
-                    folfct = objXmlFolder.SelectSingleNode("//item/path").InnerText
-                    foldername = objXmlFolder.SelectSingleNode("//item/filename").InnerText
+                    objXmlElement = objXmlItem.DocumentElement
+                    folderPath = objXmlElement.SelectSingleNode("//item/path").InnerText
+                    foldername = objXmlElement.SelectSingleNode("//item/filename").InnerText
                     ' Records whose stored path matches no configured folder stay on disk but are
                     ' left out of the list.
-                    If xmlf.SelectSingleNode("//folder[path=""" & folfct & """]") IsNot Nothing Then
+                    If xmlFolders.SelectSingleNode("//folder[path=""" & folderPath & """]") IsNot Nothing Then
                         ' An entry missing from disk is flagged status 2 only on the in-memory
                         ' node. The data.xml file is not rewritten here.
-                        If Not Directory.Exists(folfct.TrimEnd("\"c) & "\" & foldername) _
-                        And Not File.Exists(folfct.TrimEnd("\"c) & "\" & foldername) Then
-                            objXmlFolder.SelectSingleNode("//item/status").InnerText = "2"
+                        If Not Directory.Exists(folderPath.TrimEnd("\"c) & "\" & foldername) _
+                        And Not File.Exists(folderPath.TrimEnd("\"c) & "\" & foldername) Then
+                            objXmlElement.SelectSingleNode("//item/status").InnerText = "2"
                         End If
                         ' Folders are always eligible, and loose files only with Profile 0 outside
                         ' basic mode. And binds tighter than Or, so the type test reads as type 0,
                         ' or type 1 with Profile 0. A type 1 record with Profile 1 is left out.
-                        If ((objXmlFolder.SelectSingleNode("//item/folder").InnerText = "no" _
+                        If ((objXmlElement.SelectSingleNode("//item/folder").InnerText = "no" _
                              And My.Settings.Profile = 0 And Not My.Settings.BasicMode) Or _
-                            objXmlFolder.SelectSingleNode("//item/folder").InnerText = "yes") _
-                            AndAlso (objXmlFolder.SelectSingleNode("//item/type").InnerText = MediaType.Movie Or _
-                                     objXmlFolder.SelectSingleNode("//item/type").InnerText = MediaType.TVShow And _
+                            objXmlElement.SelectSingleNode("//item/folder").InnerText = "yes") _
+                            AndAlso (objXmlElement.SelectSingleNode("//item/type").InnerText = MediaType.Movie Or _
+                                     objXmlElement.SelectSingleNode("//item/type").InnerText = MediaType.TVShow And _
                                      My.Settings.Profile = 0) Then
-                            Medias.Add(objXmlFolder, objXmlFolder.SelectSingleNode("//item/filename").InnerText, Nothing, Nothing)
+                            Medias.Add(objXmlElement, objXmlElement.SelectSingleNode("//item/filename").InnerText, Nothing, Nothing)
                         End If
                     End If
                 End If

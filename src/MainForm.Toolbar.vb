@@ -587,16 +587,16 @@ Partial Public Class MainForm
 
     Private Sub MenuGenres_ItemClicked(sender As Object, e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles MenuGenres.ItemClicked
 
-        Dim Status As String = ""
+        Dim genreName As String = ""
 
         ' AutoClose is true only in filter mode. In edit mode a click changes no filter.
         If MenuGenres.AutoClose Then
-            Status = e.ClickedItem.Text
+            genreName = e.ClickedItem.Text
             StopImageLoading()
             ClearImagePanels()
             My.Settings.Status = 7
-            SplitButtonStatus.Text = Status
-            RefreshMediaListGenre(Status)
+            SplitButtonStatus.Text = genreName
+            RefreshMediaListGenre(genreName)
         End If
 
     End Sub
@@ -792,12 +792,12 @@ Partial Public Class MainForm
 
         Try
             If MenuStatus.Visible Then
-                Dim Status As String = sender.Text
+                Dim sagaName As String = sender.Text
                 StopImageLoading()
                 ClearImagePanels()
                 My.Settings.Status = 5
-                SplitButtonStatus.Text = Status
-                RefreshMediaListSaga(Status)
+                SplitButtonStatus.Text = sagaName
+                RefreshMediaListSaga(sagaName)
             Else
                 Dim xmlSaga As XmlNode = XmlGroups.SelectSingleNode("//saga/movie[.=""" & ListViewMedias.SelectedItems(0).Text & """]")
                 ' A checked entry is the title's current saga, so clicking it removes the title.

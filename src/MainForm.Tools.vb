@@ -11,7 +11,7 @@ Partial Public Class MainForm
 #Region "Tools"
 
     Private Sub CreateMenuGenres()
-        Dim Items1 As ToolStripMenuItem
+        Dim GenreItem As ToolStripMenuItem
         Dim ColGenres As String()
 
         Try
@@ -52,8 +52,8 @@ Partial Public Class MainForm
             Array.Sort(ColGenres)
 
             For Each colG As String In ColGenres
-                Items1 = MenuGenres.Items.Add(colG)
-                Items1.CheckOnClick = True
+                GenreItem = MenuGenres.Items.Add(colG)
+                GenreItem.CheckOnClick = True
             Next
 
             ItemGenreList.Visible = True
@@ -365,8 +365,8 @@ Partial Public Class MainForm
                         TextBoxCast.Text = TextBoxCast.Text.TrimEnd(", ".ToCharArray)
 
                         TextBoxDirector.Text = ""
-                        For Each actor As XmlNode In node.SelectNodes("//director")
-                            TextBoxDirector.Text &= actor.InnerText & ", "
+                        For Each director As XmlNode In node.SelectNodes("//director")
+                            TextBoxDirector.Text &= director.InnerText & ", "
                         Next
                         TextBoxDirector.Text = TextBoxDirector.Text.TrimEnd(", ".ToCharArray)
 

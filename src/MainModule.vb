@@ -449,7 +449,7 @@ Module MainModule
     Public Sub LoadSettings()
 
         Dim TempDoc As XmlDocument
-        Dim ShortCut As Integer
+        Dim CategoryIndex As Integer
 
         Try
 
@@ -538,8 +538,8 @@ Module MainModule
 
             ' Adds one entry per position from the second on, using string ids 43 upward. A length
             ' of 4 adds ids 43, 44 and 45.
-            For ShortCut = 2 To My.Settings.Categories.Length
-                SetupForm.ListViewCategories.Items.Add(GetString(41 + ShortCut))
+            For CategoryIndex = 2 To My.Settings.Categories.Length
+                SetupForm.ListViewCategories.Items.Add(GetString(41 + CategoryIndex))
             Next
 
             MainForm.EnableExportButton()
@@ -602,14 +602,14 @@ Module MainModule
                     ' For "\\nas\video\Movies": Hostname is "nas", then the share is "video" and
                     ' Path is "Movies".
                     Path = Path.Substring(Path.IndexOf("\") + 1)
-                    Dim ShareName2 As String
+                    Dim ShareName As String
 
                     'Gets the shared folder name
                     If InStr(Path, "\") Then
-                        ShareName2 = Path.Substring(0, Path.IndexOf("\"))
+                        ShareName = Path.Substring(0, Path.IndexOf("\"))
                         Path = Path.Substring(Path.IndexOf("\") + 1)
                     Else
-                        ShareName2 = Path
+                        ShareName = Path
                         Path = ""
                     End If
 
@@ -619,7 +619,7 @@ Module MainModule
                     IP = Dns.GetHostEntry(Hostname).AddressList(0).ToString()
 
                     'Create the Dune path
-                    DunePath = "smb://" & IP & "/" & ShareName2
+                    DunePath = "smb://" & IP & "/" & ShareName
 
                 Else
 
@@ -1617,36 +1617,36 @@ Module MainModule
 
         'Iterate through files and look for Episode information
         Episodes.Clear()
-        For Each Stream In GetEpisodes(VideoFiles)
+        For Each ParsedEpisode In GetEpisodes(VideoFiles)
             For Each tNode As XmlNode In xmlInfo.GetElementsByTagName("Episode")
                 ' Val turns "05" into 5 and empty text into 0. Only the first episode node with
                 ' the same season and number is used. Parsed files with no matching node are left
                 ' out of Episodes.
-                If Val(tNode.SelectSingleNode("SeasonNumber").InnerText) = Stream.SeasonNumber And Val(tNode.SelectSingleNode("EpisodeNumber").InnerText) = Stream.EpisodeNumber Then
-                    If Stream.SeasonNumber = 0 Then
+                If Val(tNode.SelectSingleNode("SeasonNumber").InnerText) = ParsedEpisode.SeasonNumber And Val(tNode.SelectSingleNode("EpisodeNumber").InnerText) = ParsedEpisode.EpisodeNumber Then
+                    If ParsedEpisode.SeasonNumber = 0 Then
                         If tNode.SelectSingleNode("airsafter_season").InnerText <> "" Then
                             ' Season-0 specials get keys that sort them among the regular
                             ' episodes. A special 4 that aired after season 3 gets "03_999_004",
                             ' which sorts after every "03_nnn_000" key.
-                            Stream.Key = String.Format("{0:00}_999_{1:000}", Val(tNode.SelectSingleNode("airsafter_season").InnerText), Stream.EpisodeNumber)
+                            ParsedEpisode.Key = String.Format("{0:00}_999_{1:000}", Val(tNode.SelectSingleNode("airsafter_season").InnerText), ParsedEpisode.EpisodeNumber)
                         ElseIf Val(tNode.SelectSingleNode("airsbefore_episode").InnerText) = 1 Then
                             ' A special 4 that aired before episode 1 of season 2 gets
                             ' "02_000_004", which sorts ahead of "02_001_000".
-                            Stream.Key = String.Format("{0:00}_000_{1:000}", Val(tNode.SelectSingleNode("airsbefore_season").InnerText), Stream.EpisodeNumber)
+                            ParsedEpisode.Key = String.Format("{0:00}_000_{1:000}", Val(tNode.SelectSingleNode("airsbefore_season").InnerText), ParsedEpisode.EpisodeNumber)
                         Else
                             ' A special 3 that aired before episode 5 of season 2 gets
                             ' "02_004_003", which falls between "02_004_000" and "02_005_000". An
                             ' empty airsbefore_season reads as 0 through Val.
-                            Stream.Key = String.Format("{0:00}_{1:000}_{2:000}", Val(tNode.SelectSingleNode("airsbefore_season").InnerText), Val(tNode.SelectSingleNode("airsbefore_episode").InnerText) - 1, Stream.EpisodeNumber)
+                            ParsedEpisode.Key = String.Format("{0:00}_{1:000}_{2:000}", Val(tNode.SelectSingleNode("airsbefore_season").InnerText), Val(tNode.SelectSingleNode("airsbefore_episode").InnerText) - 1, ParsedEpisode.EpisodeNumber)
                         End If
                     Else
                         ' Regular episodes end in a zero field: season 2, episode 5 gives
                         ' "02_005_000". The first two characters are always the season, and
                         ' UpdateTVShowXML uses them to build folder paths.
-                        Stream.Key = String.Format("{0:00}_{1:000}_000", Stream.SeasonNumber, Stream.EpisodeNumber)
+                        ParsedEpisode.Key = String.Format("{0:00}_{1:000}_000", ParsedEpisode.SeasonNumber, ParsedEpisode.EpisodeNumber)
                     End If
-                    Stream.Node = tNode
-                    Episodes.Add(Stream)
+                    ParsedEpisode.Node = tNode
+                    Episodes.Add(ParsedEpisode)
                     Exit For
                 End If
             Next
@@ -1656,15 +1656,15 @@ Module MainModule
         SortCollection(Episodes, "Key", True)
 
         'Add info for each episode
-        For Each Stream As Episode In Episodes
+        For Each ParsedEpisode As Episode In Episodes
             ' xmlInfo is reused here as a scratch document. Every series-level field must be
             ' copied out before this loop starts.
             xmlInfo.LoadXml("<episode season='' episode='' key=''><title></title><plot></plot><aired></aired><rating></rating><director></director><image></image><file></file></episode>")
             Element = xmlInfo.DocumentElement
-            Node = Stream.Node
-            Element.Attributes.GetNamedItem("season").Value = Stream.SeasonNumber
-            Element.Attributes.GetNamedItem("episode").Value = Stream.EpisodeNumber
-            Element.Attributes.GetNamedItem("key").Value = Stream.Key
+            Node = ParsedEpisode.Node
+            Element.Attributes.GetNamedItem("season").Value = ParsedEpisode.SeasonNumber
+            Element.Attributes.GetNamedItem("episode").Value = ParsedEpisode.EpisodeNumber
+            Element.Attributes.GetNamedItem("key").Value = ParsedEpisode.Key
             Element.SelectSingleNode("title").InnerText = Node.SelectSingleNode("EpisodeName").InnerText
             Element.SelectSingleNode("plot").InnerText = Node.SelectSingleNode("Overview").InnerText
             Element.SelectSingleNode("aired").InnerText = Node.SelectSingleNode("FirstAired").InnerText
@@ -1672,7 +1672,7 @@ Module MainModule
             Element.SelectSingleNode("rating").InnerText = Node.SelectSingleNode("Rating").InnerText
             Element.SelectSingleNode("director").InnerText = Node.SelectSingleNode("Director").InnerText
             Element.SelectSingleNode("image").InnerText = Node.SelectSingleNode("filename").InnerText
-            Element.SelectSingleNode("file").InnerText = Stream.File
+            Element.SelectSingleNode("file").InnerText = ParsedEpisode.File
             ' ImportNode is needed because Element belongs to the scratch document, and
             ' AppendChild only accepts nodes owned by Xml.
             Xml.SelectSingleNode("//info").AppendChild(Xml.ImportNode(Element, True))
@@ -1695,7 +1695,7 @@ Module MainModule
         Dim xmlImage As New XmlDocument
         ' Both paths are built from the item's filename text, under data and interface\01 in the
         ' workspace.
-        Dim DunePath As String = My.Settings.Workspace & "\data\" & XmlInfo.SelectSingleNode("//item/filename").InnerText
+        Dim ShowFolder As String = My.Settings.Workspace & "\data\" & XmlInfo.SelectSingleNode("//item/filename").InnerText
         Dim InterfacePath As String = My.Settings.Workspace & "\interface\01\" & XmlInfo.SelectSingleNode("//item/filename").InnerText
 
         xmlInfoFile.Load(InfoFile)
@@ -1742,29 +1742,29 @@ Module MainModule
                 Node.ParentNode.RemoveChild(Node)
                 ' For season 2, episode 5, this deletes "2x5.jpg" and the interface folder
                 ' "02\02_005_000" with everything in it.
-                File.Delete(DunePath & "\" & Node.Attributes.GetNamedItem("season").Value & "x" & Node.Attributes.GetNamedItem("episode").Value & ".jpg")
+                File.Delete(ShowFolder & "\" & Node.Attributes.GetNamedItem("season").Value & "x" & Node.Attributes.GetNamedItem("episode").Value & ".jpg")
                 Directory.Delete(InterfacePath & "\" & Node.Attributes.GetNamedItem("key").Value.Substring(0, 2) & "\" & Node.Attributes.GetNamedItem("key").Value, True)
             Next
         End If
 
         'Iterate through files and look for Episode information
         Episodes.Clear()
-        For Each Stream In GetEpisodes(VideoFiles)
+        For Each ParsedEpisode In GetEpisodes(VideoFiles)
             For Each tNode As XmlNode In xmlInfoFile.GetElementsByTagName("Episode")
-                If Val(tNode.SelectSingleNode("SeasonNumber").InnerText) = Stream.SeasonNumber And Val(tNode.SelectSingleNode("EpisodeNumber").InnerText) = Stream.EpisodeNumber Then
-                    If Stream.SeasonNumber = 0 Then
+                If Val(tNode.SelectSingleNode("SeasonNumber").InnerText) = ParsedEpisode.SeasonNumber And Val(tNode.SelectSingleNode("EpisodeNumber").InnerText) = ParsedEpisode.EpisodeNumber Then
+                    If ParsedEpisode.SeasonNumber = 0 Then
                         If tNode.SelectSingleNode("airsafter_season").InnerText <> "" Then
-                            Stream.Key = String.Format("{0:00}_999_{1:000}", Val(tNode.SelectSingleNode("airsafter_season").InnerText), Stream.EpisodeNumber)
+                            ParsedEpisode.Key = String.Format("{0:00}_999_{1:000}", Val(tNode.SelectSingleNode("airsafter_season").InnerText), ParsedEpisode.EpisodeNumber)
                         ElseIf Val(tNode.SelectSingleNode("airsbefore_episode").InnerText) = 1 Then
-                            Stream.Key = String.Format("{0:00}_000_{1:000}", Val(tNode.SelectSingleNode("airsbefore_season").InnerText), Stream.EpisodeNumber)
+                            ParsedEpisode.Key = String.Format("{0:00}_000_{1:000}", Val(tNode.SelectSingleNode("airsbefore_season").InnerText), ParsedEpisode.EpisodeNumber)
                         Else
-                            Stream.Key = String.Format("{0:00}_{1:000}_{2:000}", Val(tNode.SelectSingleNode("airsbefore_season").InnerText), Val(tNode.SelectSingleNode("airsbefore_episode").InnerText) - 1, Stream.EpisodeNumber)
+                            ParsedEpisode.Key = String.Format("{0:00}_{1:000}_{2:000}", Val(tNode.SelectSingleNode("airsbefore_season").InnerText), Val(tNode.SelectSingleNode("airsbefore_episode").InnerText) - 1, ParsedEpisode.EpisodeNumber)
                         End If
                     Else
-                        Stream.Key = String.Format("{0:00}_{1:000}_000", Stream.SeasonNumber, Stream.EpisodeNumber)
+                        ParsedEpisode.Key = String.Format("{0:00}_{1:000}_000", ParsedEpisode.SeasonNumber, ParsedEpisode.EpisodeNumber)
                     End If
-                    Stream.Node = tNode
-                    Episodes.Add(Stream)
+                    ParsedEpisode.Node = tNode
+                    Episodes.Add(ParsedEpisode)
                     Exit For
                 End If
             Next
@@ -1774,16 +1774,16 @@ Module MainModule
         SortCollection(Episodes, "Key", True)
 
         'Add info for new episodes
-        For Each Stream As Episode In Episodes
+        For Each ParsedEpisode As Episode In Episodes
             ' Only keys not already in the document are added, so an existing episode entry is not
             ' rewritten from the new series file.
-            If XmlInfo.SelectSingleNode("//episode[@key='" & Stream.Key & "']") Is Nothing Then
+            If XmlInfo.SelectSingleNode("//episode[@key='" & ParsedEpisode.Key & "']") Is Nothing Then
                 xmlInfoFile.LoadXml("<episode season='' episode='' key=''><title></title><plot></plot><aired></aired><rating></rating><director></director><image></image><file></file></episode>")
                 Element = xmlInfoFile.DocumentElement
-                Node = Stream.Node
-                Element.Attributes.GetNamedItem("season").Value = Stream.SeasonNumber
-                Element.Attributes.GetNamedItem("episode").Value = Stream.EpisodeNumber
-                Element.Attributes.GetNamedItem("key").Value = Stream.Key
+                Node = ParsedEpisode.Node
+                Element.Attributes.GetNamedItem("season").Value = ParsedEpisode.SeasonNumber
+                Element.Attributes.GetNamedItem("episode").Value = ParsedEpisode.EpisodeNumber
+                Element.Attributes.GetNamedItem("key").Value = ParsedEpisode.Key
                 Element.SelectSingleNode("title").InnerText = Node.SelectSingleNode("EpisodeName").InnerText
                 Element.SelectSingleNode("plot").InnerText = Node.SelectSingleNode("Overview").InnerText
                 Element.SelectSingleNode("aired").InnerText = Node.SelectSingleNode("FirstAired").InnerText
@@ -1791,7 +1791,7 @@ Module MainModule
                 Element.SelectSingleNode("rating").InnerText = Node.SelectSingleNode("Rating").InnerText
                 Element.SelectSingleNode("director").InnerText = Node.SelectSingleNode("Director").InnerText
                 Element.SelectSingleNode("image").InnerText = Node.SelectSingleNode("filename").InnerText
-                Element.SelectSingleNode("file").InnerText = Stream.File
+                Element.SelectSingleNode("file").InnerText = ParsedEpisode.File
                 XmlInfo.SelectSingleNode("//info").AppendChild(XmlInfo.ImportNode(Element, True))
             End If
         Next
@@ -1799,7 +1799,7 @@ Module MainModule
         ' The template decides the artwork: a tv/banner node means a banner, otherwise a poster.
         ' An existing file is never replaced.
         If CurrentTemplate.Xml.SelectSingleNode("//template/tv/banner") IsNot Nothing Then
-            If File.Exists(DunePath & "\banner.jpg") = False Then
+            If File.Exists(ShowFolder & "\banner.jpg") = False Then
                 Try
                     Node = XmlInfo.SelectSingleNode("//banner")
                     ' WebClient runs one asynchronous operation at a time, so this spins until the
@@ -1807,18 +1807,18 @@ Module MainModule
                     ' returned.
                     Do
                     Loop While PosterDownload.IsBusy
-                    PosterDownload.DownloadFileAsync(New System.Uri("http://www.thetvdb.com/banners/" & Node.InnerText), DunePath & "\banner.jpg")
+                    PosterDownload.DownloadFileAsync(New System.Uri("http://www.thetvdb.com/banners/" & Node.InnerText), ShowFolder & "\banner.jpg")
                 Catch ex As Exception
 
                 End Try
             End If
         Else
-            If File.Exists(DunePath & "\poster.jpg") = False Then
+            If File.Exists(ShowFolder & "\poster.jpg") = False Then
                 Try
                     Node = XmlInfo.SelectSingleNode("//poster")
                     Do
                     Loop While PosterDownload.IsBusy
-                    PosterDownload.DownloadFileAsync(New System.Uri("http://www.thetvdb.com/banners/" & Node.InnerText), DunePath & "\poster.jpg")
+                    PosterDownload.DownloadFileAsync(New System.Uri("http://www.thetvdb.com/banners/" & Node.InnerText), ShowFolder & "\poster.jpg")
                 Catch ex As Exception
 
                 End Try
@@ -1916,8 +1916,8 @@ Module MainModule
         base64_UserName = Convert.ToBase64String(System.Text.Encoding.UTF8.GetBytes(CPUser.ToLower))
 
         sha1_Password = ""
-        For Each bPassword As Byte In SHA1.ComputeHash(System.Text.Encoding.UTF8.GetBytes(CPUser.ToLower & CPPassword))
-            sha1_Password += bPassword.ToString("x2")
+        For Each HashByte As Byte In SHA1.ComputeHash(System.Text.Encoding.UTF8.GetBytes(CPUser.ToLower & CPPassword))
+            sha1_Password += HashByte.ToString("x2")
         Next
 
     End Sub
@@ -2129,12 +2129,12 @@ Module MainModule
     Public Function LetterToUNC(ByRef DriveLetter As String) As String
 
         Dim NetR(1023) As NETRESOURCE
-        Dim x, cb, cEntries As Integer, hEnum As Integer, DrvLetter As String
-        Dim DrvTmp As String, rc As Integer
-        Dim UNCname_Renamed As String
+        Dim x, cb, cEntries As Integer, hEnum As Integer, RemoteName As String
+        Dim LocalName As String, rc As Integer
+        Dim UNCName As String
         Dim AddrForDeref As IntPtr
         rc = WNetOpenEnum(RESOURCE_CONNECTED, RESOURCETYPE_ANY, 0, NetR(0), hEnum)
-        UNCname_Renamed = ""
+        UNCName = ""
         If rc = 0 And hEnum <> 0 Then
             ' On input, the maximum number of entries wanted; on return, the number actually
             ' written.
@@ -2146,25 +2146,25 @@ Module MainModule
             rc = WNetEnumResource(hEnum, cEntries, NetR(0), cb)
             If rc = 0 Then
                 For x = 0 To cEntries - 1
-                    DrvTmp = ""
+                    LocalName = ""
                     If NetR(x).lpLocalName <> 0 Then
                         AddrForDeref = New IntPtr(NetR(x).lpLocalName)
-                        DrvTmp = Runtime.InteropServices.Marshal.PtrToStringAnsi(AddrForDeref)
+                        LocalName = Runtime.InteropServices.Marshal.PtrToStringAnsi(AddrForDeref)
                     End If
-                    If UCase(DrvTmp) = UCase(DriveLetter) Then
-                        DrvLetter = ""
+                    If UCase(LocalName) = UCase(DriveLetter) Then
+                        RemoteName = ""
                         If NetR(x).lpRemoteName <> 0 Then
                             AddrForDeref = New IntPtr(NetR(x).lpRemoteName)
-                            DrvLetter = Runtime.InteropServices.Marshal.PtrToStringAnsi(AddrForDeref)
+                            RemoteName = Runtime.InteropServices.Marshal.PtrToStringAnsi(AddrForDeref)
                         End If
-                        UNCname_Renamed = DrvLetter
+                        UNCName = RemoteName
                         Exit For
                     End If
                 Next x
             End If
         End If
         rc = WNetCloseEnum(hEnum)
-        Return UNCname_Renamed
+        Return UNCName
 
     End Function
 

@@ -27,12 +27,12 @@ Partial Public Class ProcessForm
         'ACTOR
         Try
             Dim strInfo As String
-            Dim alo As Integer = 0
+            Dim actorCount As Integer = 0
             ' Only the first five actors are filed. The counter also advances when filing an actor
             ' fails, so failed entries still count toward five.
             For Each itm As XmlNode In XmlInfo.SelectNodes("//actor")
                 strInfo = itm.InnerText
-                alo = alo + 1
+                actorCount = actorCount + 1
                 Try
                     ' Sub-folder is the first letter after the last space, e.g. "Tom Hanks" gives
                     ' "H". A name without a space uses its first letter. An empty name or a
@@ -40,7 +40,7 @@ Partial Public Class ProcessForm
                     CreateIndexItem(XmlInfo.SelectSingleNode("//item/filename").InnerText, XmlInfo.SelectSingleNode("//info/sort_title").InnerText, strInfo, "00" & "\" & "05" & "\" & strInfo.Substring(strInfo.LastIndexOf(" ") + 1, 1))
                 Catch ex As Exception
                 End Try
-                If (alo = 5) Then Exit For
+                If (actorCount = 5) Then Exit For
             Next
         Catch ex As Exception
         End Try
@@ -60,23 +60,23 @@ Partial Public Class ProcessForm
 
         'RUNTIME
         Dim sTime As String
-        Dim lenM As Integer
-        Dim lenS As Integer
+        Dim runtimeHours As Integer
+        Dim runtimeMinutes As Integer
         Try
             ' Runtime is taken as minutes. It is split into hours plus a half-hour step: 125 gives
             ' "2h 30", 155 gives "3h 00", 90 gives "1h 30". A runtime of 0 or one that won't parse
             ' files nothing.
-            lenS = Val(XmlInfo.SelectSingleNode("//info/runtime").InnerText)
-            lenM = Fix(lenS / 60)
-            lenS = lenS Mod 60
-            If lenS > 30 Then
-                lenM = lenM + 1
-                lenS = 0
-            ElseIf lenS > 0 Then
-                lenS = 30
+            runtimeMinutes = Val(XmlInfo.SelectSingleNode("//info/runtime").InnerText)
+            runtimeHours = Fix(runtimeMinutes / 60)
+            runtimeMinutes = runtimeMinutes Mod 60
+            If runtimeMinutes > 30 Then
+                runtimeHours = runtimeHours + 1
+                runtimeMinutes = 0
+            ElseIf runtimeMinutes > 0 Then
+                runtimeMinutes = 30
             End If
-            If (lenM + lenS) > 0 Then
-                sTime = lenM & "h " & String.Format("{0:00}", lenS)
+            If (runtimeHours + runtimeMinutes) > 0 Then
+                sTime = runtimeHours & "h " & String.Format("{0:00}", runtimeMinutes)
                 CreateIndexItem(XmlInfo.SelectSingleNode("//item/filename").InnerText, XmlInfo.SelectSingleNode("//info/sort_title").InnerText, sTime, "00" & "\" & "07")
             End If
         Catch ex As Exception
@@ -167,16 +167,16 @@ Partial Public Class ProcessForm
             'ACTOR
             Try
                 Dim strInfo As String
-                Dim alo As Integer = 0
+                Dim actorCount As Integer = 0
                 ' Uses the same five-actor cutoff as AddToIndex, so the same actors are removed.
                 For Each itm As XmlNode In XmlInfo.SelectNodes("//actor")
                     strInfo = itm.InnerText
-                    alo = alo + 1
+                    actorCount = actorCount + 1
                     Try
                         RemoveIndexItem(XmlInfo.SelectSingleNode("//item/filename").InnerText, XmlInfo.SelectSingleNode("//info/sort_title").InnerText, strInfo, "00" & "\" & "05" & "\" & strInfo.Substring(strInfo.LastIndexOf(" ") + 1, 1))
                     Catch ex As Exception
                     End Try
-                    If (alo = 5) Then Exit For
+                    If (actorCount = 5) Then Exit For
                 Next
             Catch ex As Exception
             End Try
@@ -196,20 +196,20 @@ Partial Public Class ProcessForm
 
             'RUNTIME
             Dim sTime As String
-            Dim lenM As Integer
-            Dim lenS As Integer
+            Dim runtimeHours As Integer
+            Dim runtimeMinutes As Integer
             Try
-                lenS = Val(XmlInfo.SelectSingleNode("//info/runtime").InnerText)
-                lenM = Fix(lenS / 60)
-                lenS = lenS Mod 60
-                If lenS > 30 Then
-                    lenM = lenM + 1
-                    lenS = 0
-                ElseIf lenS > 0 Then
-                    lenS = 30
+                runtimeMinutes = Val(XmlInfo.SelectSingleNode("//info/runtime").InnerText)
+                runtimeHours = Fix(runtimeMinutes / 60)
+                runtimeMinutes = runtimeMinutes Mod 60
+                If runtimeMinutes > 30 Then
+                    runtimeHours = runtimeHours + 1
+                    runtimeMinutes = 0
+                ElseIf runtimeMinutes > 0 Then
+                    runtimeMinutes = 30
                 End If
-                If (lenM + lenS) > 0 Then
-                    sTime = lenM & "h " & String.Format("{0:00}", lenS)
+                If (runtimeHours + runtimeMinutes) > 0 Then
+                    sTime = runtimeHours & "h " & String.Format("{0:00}", runtimeMinutes)
                     RemoveIndexItem(XmlInfo.SelectSingleNode("//item/filename").InnerText, XmlInfo.SelectSingleNode("//info/sort_title").InnerText, sTime, "00" & "\" & "07")
                 End If
             Catch ex As Exception

@@ -13,7 +13,7 @@ Partial Public Class ProcessForm
     ' CreateIndexItem creates a new index item (= subfolder) in an index folder and
     ' adds this item to the index-dune_folder.txt.
     Private Sub CreateIndexItem(ByVal Movie As String, ByVal Caption As String, ByVal IndexItem As String, ByVal Path As String)
-        Dim m_convertor As New ColorConverter
+        Dim ColorConvert As New ColorConverter
         Try
             ' Without a caption no folder, file or icon is created.
             If IndexItem <> "" Then                                                     ' don't create index folder if there is no index folder caption
@@ -69,18 +69,18 @@ Partial Public Class ProcessForm
                 ' updated instead of appended twice; only a whole caption field matches.
                 If DuneAdditionalText.Contains(".caption=" & Caption & "|") = False Then
 
-                    Dim itemcount As Integer
+                    Dim itemIndex As Integer
                     Try
                         ' Text after the last "item." looks like "7.icon_valign=center". Val("7.")
                         ' gives 7, so the new item becomes 8. On an empty list Substring(4) throws
                         ' and numbering starts at 0.
                         Dim tmp As String = DuneAdditionalText.Substring(DuneAdditionalText.LastIndexOf("item.") + 5)
-                        itemcount = Val(tmp.Substring(0, tmp.LastIndexOf(".") + 1)) + 1
+                        itemIndex = Val(tmp.Substring(0, tmp.LastIndexOf(".") + 1)) + 1
                     Catch ex As Exception
-                        itemcount = 0
+                        itemIndex = 0
                     End Try
                     ' Add new item
-                    DuneAdditionalText = DuneAdditionalText & "|item." & itemcount & ".caption=" & Caption & "|item." & itemcount & ".media_action=browse|item." & itemcount & ".media_url=" & background_path & "/99/" & Movie & "|item." & itemcount & ".icon_path=" & background_path & "/99/" & Movie & "/icon.aai|item." & itemcount & ".icon_sel_path=" & background_path & "/99/" & Movie & "/icon.aai|item." & itemcount & ".icon_scale_factor=" & CurrentTemplate.Xml.SelectSingleNode("//template/movie/iconview/icon").Attributes.GetNamedItem("scale").Value & "|item." & itemcount & ".icon_sel_scale_factor=1|item." & itemcount & ".icon_valign=center"
+                    DuneAdditionalText = DuneAdditionalText & "|item." & itemIndex & ".caption=" & Caption & "|item." & itemIndex & ".media_action=browse|item." & itemIndex & ".media_url=" & background_path & "/99/" & Movie & "|item." & itemIndex & ".icon_path=" & background_path & "/99/" & Movie & "/icon.aai|item." & itemIndex & ".icon_sel_path=" & background_path & "/99/" & Movie & "/icon.aai|item." & itemIndex & ".icon_scale_factor=" & CurrentTemplate.Xml.SelectSingleNode("//template/movie/iconview/icon").Attributes.GetNamedItem("scale").Value & "|item." & itemIndex & ".icon_sel_scale_factor=1|item." & itemIndex & ".icon_valign=center"
 
                 Else
                     ' if the item is already present, just update the scale factor of the icon.
@@ -89,29 +89,29 @@ Partial Public Class ProcessForm
                     matchlist = regex.Matches(DuneAdditionalText)
                     If matchlist.Count > 0 Then
                         Try
-                            Dim itemcount As Integer
+                            Dim itemIndex As Integer
                             regex = New Regex("item.\d{1,5}.")
                             matchlist = regex.Matches(matchlist(0).Value)
                             ' The match looks like "item.12.". Substring(4) gives ".12.", removing
                             ' the dots leaves "12", so Val returns 12.
-                            itemcount = Val(matchlist(0).Value.Substring(4).Replace(".", ""))
+                            itemIndex = Val(matchlist(0).Value.Substring(4).Replace(".", ""))
 
-                            regex = New Regex("item." & itemcount & ".icon_scale_factor=[^|]+\|")
+                            regex = New Regex("item." & itemIndex & ".icon_scale_factor=[^|]+\|")
                             matchlist = regex.Matches(DuneAdditionalText)
                             ' Only the value after "=" is replaced with the template's current
                             ' scale. The "item.N." prefix keeps the replaced text specific to this
                             ' item.
                             DuneAdditionalText = DuneAdditionalText.Replace(matchlist(0).Value, matchlist(0).Value.Substring(0, matchlist(0).Value.IndexOf("=") + 1) & CurrentTemplate.Xml.SelectSingleNode("//template/movie/iconview/icon").Attributes.GetNamedItem("scale").Value & "|")
 
-                            regex = New Regex("item." & itemcount & ".icon_sel_scale_factor=1")
+                            regex = New Regex("item." & itemIndex & ".icon_sel_scale_factor=1")
                             matchlist = regex.Matches(DuneAdditionalText)
                             ' Entries written without icon_sel_scale_factor get it inserted right
                             ' after their icon_scale_factor field. Existing entries then carry the
                             ' same fields as new ones.
                             If matchlist.Count = 0 Then
-                                regex = New Regex("item." & itemcount & ".icon_scale_factor=[^|]+\|")
+                                regex = New Regex("item." & itemIndex & ".icon_scale_factor=[^|]+\|")
                                 matchlist = regex.Matches(DuneAdditionalText)
-                                DuneAdditionalText = DuneAdditionalText.Replace(matchlist(0).Value, matchlist(0).Value & "item." & itemcount & ".icon_sel_scale_factor=1|")
+                                DuneAdditionalText = DuneAdditionalText.Replace(matchlist(0).Value, matchlist(0).Value & "item." & itemIndex & ".icon_sel_scale_factor=1|")
                             End If
 
                         Catch ex As Exception
@@ -127,49 +127,49 @@ Partial Public Class ProcessForm
                 ' Here the index icons/colors are created
 
                 ' Load settings of the actual index folder (text settings, selected text).
-                Dim IconXPath As Xml.XmlNode = Nothing
+                Dim IconTextNode As Xml.XmlNode = Nothing
 
                 ' "real" index folders
                 If PathName.Contains("00\04") Then               ' genre index
-                    IconXPath = CurrentTemplate.Xml.SelectSingleNode("//template/menu/index/genres/text")
+                    IconTextNode = CurrentTemplate.Xml.SelectSingleNode("//template/menu/index/genres/text")
                 End If
                 If PathName.Contains("00\05") Then               ' actor index
-                    IconXPath = CurrentTemplate.Xml.SelectSingleNode("//template/menu/index/actors/text")
+                    IconTextNode = CurrentTemplate.Xml.SelectSingleNode("//template/menu/index/actors/text")
                 End If
                 If PathName.Contains("00\06") Then               ' director index
-                    IconXPath = CurrentTemplate.Xml.SelectSingleNode("//template/menu/index/directors/text")
+                    IconTextNode = CurrentTemplate.Xml.SelectSingleNode("//template/menu/index/directors/text")
                 End If
                 If PathName.Contains("00\07") Then               ' duration index
-                    IconXPath = CurrentTemplate.Xml.SelectSingleNode("//template/menu/index/durations/text")
+                    IconTextNode = CurrentTemplate.Xml.SelectSingleNode("//template/menu/index/durations/text")
                 End If
                 If PathName.Contains("00\09") Then               ' year index
-                    IconXPath = CurrentTemplate.Xml.SelectSingleNode("//template/menu/index/years/text")
+                    IconTextNode = CurrentTemplate.Xml.SelectSingleNode("//template/menu/index/years/text")
                 End If
                 If PathName.Contains("00\10") Then               ' rating index
-                    IconXPath = CurrentTemplate.Xml.SelectSingleNode("//template/menu/index/ratings/text")
+                    IconTextNode = CurrentTemplate.Xml.SelectSingleNode("//template/menu/index/ratings/text")
                 End If
                 If PathName.Contains("00\11") Then               ' type index
-                    IconXPath = CurrentTemplate.Xml.SelectSingleNode("//template/menu/index/types/text")
+                    IconTextNode = CurrentTemplate.Xml.SelectSingleNode("//template/menu/index/types/text")
                 End If
 
                 ' The path checks are independent and later ones override earlier ones. If none
-                ' matches, IconXPath stays Nothing, the icon steps throw into the outer Catch, and
+                ' matches, IconTextNode stays Nothing, the icon steps throw into the outer Catch, and
                 ' the folder gets no icons.
                 If PathName.Contains("00\08") Then               ' country index
-                    IconXPath = CurrentTemplate.Xml.SelectSingleNode("//template/menu/index/countries/text")
+                    IconTextNode = CurrentTemplate.Xml.SelectSingleNode("//template/menu/index/countries/text")
 
 
                     ' options for flag icons
                     ' get text style from template, i.e. "Bold"
-                    Dim TextStyle As FontStyle = GetTextStyle(IconXPath)
+                    Dim TextStyle As FontStyle = GetTextStyle(IconTextNode)
                     ' get text case from template, i.e. "Uppercase"
-                    Dim TextCase As String = GetTextCase(IconXPath)
+                    Dim TextCase As String = GetTextCase(IconTextNode)
 
                     ' create font
-                    Dim icon_font As New Font(GetFontFamily(IconXPath.Attributes.GetNamedItem("font").Value), CInt(IconXPath.Attributes.GetNamedItem("size").Value), TextStyle)
+                    Dim icon_font As New Font(GetFontFamily(IconTextNode.Attributes.GetNamedItem("font").Value), CInt(IconTextNode.Attributes.GetNamedItem("size").Value), TextStyle)
 
                     ' create brush for text color
-                    Dim TextBrush As New SolidBrush(CType(m_convertor.ConvertFromString(IconXPath.Attributes.GetNamedItem("color").Value), Color))
+                    Dim TextBrush As New SolidBrush(CType(ColorConvert.ConvertFromString(IconTextNode.Attributes.GetNamedItem("color").Value), Color))
 
                     ' leave enough space at the left of an aai file
                     Dim StrFormat As New StringFormat
@@ -199,7 +199,7 @@ Partial Public Class ProcessForm
                     AAImageLib.AAI.SaveAAI(bitmap, PathName & "\" & IndexItem & "\icon.aai")
 
                     ' selected colored icon
-                    TextBrush = New SolidBrush(CType(m_convertor.ConvertFromString(IconXPath.Attributes.GetNamedItem("selectedcolor").Value), Color))
+                    TextBrush = New SolidBrush(CType(ColorConvert.ConvertFromString(IconTextNode.Attributes.GetNamedItem("selectedcolor").Value), Color))
 
                     ' icon_sel.aai
                     ' generate a bitmap for aai icon_sel
@@ -225,15 +225,15 @@ Partial Public Class ProcessForm
                 Else           ' all other index folders
 
                     ' get text style from template, i.e. "Bold"
-                    Dim TextStyle As FontStyle = GetTextStyle(IconXPath)
+                    Dim TextStyle As FontStyle = GetTextStyle(IconTextNode)
                     ' get text case from template, i.e. "Uppercase"
-                    Dim TextCase As String = GetTextCase(IconXPath)
+                    Dim TextCase As String = GetTextCase(IconTextNode)
 
                     ' create font
-                    Dim icon_font As New Font(GetFontFamily(IconXPath.Attributes.GetNamedItem("font").Value), CInt(IconXPath.Attributes.GetNamedItem("size").Value), TextStyle)
+                    Dim icon_font As New Font(GetFontFamily(IconTextNode.Attributes.GetNamedItem("font").Value), CInt(IconTextNode.Attributes.GetNamedItem("size").Value), TextStyle)
 
                     ' create brush for text color
-                    Dim TextBrush As New SolidBrush(CType(m_convertor.ConvertFromString(IconXPath.Attributes.GetNamedItem("color").Value), Color))
+                    Dim TextBrush As New SolidBrush(CType(ColorConvert.ConvertFromString(IconTextNode.Attributes.GetNamedItem("color").Value), Color))
 
                     Dim StrFormat As New StringFormat
                     ' Text is centred horizontally within the padded width.
@@ -247,18 +247,18 @@ Partial Public Class ProcessForm
                     Dim g3 As Graphics = Graphics.FromImage(New Bitmap(16, 16))
                     size = g3.MeasureString(strIndexItem, icon_font)
                     ' round up to an even width
-                    Dim x1 As Integer = size.Width + 8
+                    Dim iconWidth As Integer = size.Width + 8
                     ' Both values are stored as Integer, so the measured height is rounded to
                     ' whole pixels.
-                    Dim y1 As Integer = size.Height
+                    Dim iconHeight As Integer = size.Height
                     ' Width gets 8 px of padding and is rounded up to even. A measured 53.4 plus 8
                     ' gives 61.4, which is stored as 61 and becomes 62.
-                    If x1 Mod 2 <> 0 Then x1 = x1 + 1
-                    Dim rect As New Rectangle(0, 0, x1, y1)
+                    If iconWidth Mod 2 <> 0 Then iconWidth = iconWidth + 1
+                    Dim rect As New Rectangle(0, 0, iconWidth, iconHeight)
 
                     ' icon.aai
                     ' generate a bitmap for aai icon
-                    Dim bitmap As New Bitmap(x1, y1)
+                    Dim bitmap As New Bitmap(iconWidth, iconHeight)
 
                     g3 = Graphics.FromImage(bitmap)
                     g3.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
@@ -269,7 +269,7 @@ Partial Public Class ProcessForm
                     AAImageLib.AAI.SaveAAI(bitmap, PathName & "\" & IndexItem & "\icon.aai")
 
                     ' selected colored icon
-                    TextBrush = New SolidBrush(CType(m_convertor.ConvertFromString(IconXPath.Attributes.GetNamedItem("selectedcolor").Value), Color))
+                    TextBrush = New SolidBrush(CType(ColorConvert.ConvertFromString(IconTextNode.Attributes.GetNamedItem("selectedcolor").Value), Color))
 
                     ' icon_sel.aai
                     ' generate a bitmap for aai icon_sel
@@ -278,12 +278,12 @@ Partial Public Class ProcessForm
                     ' the normal one.
                     size = g3.MeasureString(strIndexItem, icon_font)
                     ' round up to an even width
-                    x1 = size.Width + 8
-                    y1 = size.Height
-                    If x1 Mod 2 <> 0 Then x1 = x1 + 1
-                    rect = New Rectangle(0, 0, x1, y1)
+                    iconWidth = size.Width + 8
+                    iconHeight = size.Height
+                    If iconWidth Mod 2 <> 0 Then iconWidth = iconWidth + 1
+                    rect = New Rectangle(0, 0, iconWidth, iconHeight)
 
-                    bitmap = New Bitmap(x1, y1)
+                    bitmap = New Bitmap(iconWidth, iconHeight)
 
                     g3 = Graphics.FromImage(bitmap)
                     g3.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
@@ -345,15 +345,15 @@ Partial Public Class ProcessForm
                 matchlist = regex.Matches(DuneAdditionalText)
                 If matchlist.Count > 0 Then
                     Try
-                        Dim itemcount As Integer
+                        Dim itemIndex As Integer
                         regex = New Regex("item.\d{1,5}.")
                         matchlist = regex.Matches(matchlist(0).Value)
-                        itemcount = Val(matchlist(0).Value.Substring(4).Replace(".", ""))
+                        itemIndex = Val(matchlist(0).Value.Substring(4).Replace(".", ""))
 
                         ' Since "." does not match a line break, each match runs only to the end
                         ' of one field line. Every field of the removed item is dropped, while
                         ' other items stay intact.
-                        regex = New Regex("item\." & itemcount & "\..+")
+                        regex = New Regex("item\." & itemIndex & "\..+")
                         matchlist = regex.Matches(DuneAdditionalText)
                         For Each match As Match In matchlist
                             DuneAdditionalText = DuneAdditionalText.Replace(match.Value, "")
@@ -368,7 +368,7 @@ Partial Public Class ProcessForm
                         matchlist = regex.Matches(DuneAdditionalText)
                         For Each match As Match In matchlist
                             Dim index As Integer = Val(match.Value.Substring(4).Replace(".", ""))
-                            If index > itemcount Then
+                            If index > itemIndex Then
                                 DuneAdditionalText = DuneAdditionalText.Replace("item." & index & ".", "item." & index - 1 & ".")
                             End If
                         Next

@@ -14,14 +14,14 @@ Partial Public Class ProcessForm
         Dim TextBrush As SolidBrush
         Dim TextFont As Font
         Dim TextStyle As New StringFormat
-        Dim TextColor As New ColorConverter
+        Dim ColorConvert As New ColorConverter
         Dim LetterRectangle As Rectangle
         Dim TextWidth As Integer
         Dim TextHeight As Integer
         Dim TextSize As New SizeF
         Dim Index As XmlNode
         Dim CaseIndicator As String
-        Dim Language As String
+        Dim Letter As String
         Dim FirstLetter As Integer
         Dim FontStyle As FontStyle
 
@@ -44,23 +44,23 @@ Partial Public Class ProcessForm
 
         For LetterCount As Integer = FirstLetter To 26
             If LetterCount = 0 Then
-                Language = "0-9"
+                Letter = "0-9"
             Else
                 ' Index 1 gives Chr(65) = "A" and index 26 gives Chr(90) = "Z".
-                Language = Chr(64 + LetterCount)
+                Letter = Chr(64 + LetterCount)
             End If
 
-            Directory.CreateDirectory(Path & "\" & Language)
-            TextBrush = New SolidBrush(TextColor.ConvertFromString(Index.Attributes.GetNamedItem("color").Value))
+            Directory.CreateDirectory(Path & "\" & Letter)
+            TextBrush = New SolidBrush(ColorConvert.ConvertFromString(Index.Attributes.GetNamedItem("color").Value))
             ' The case change comes after the folder is created with the upper-case name. Later
             ' paths use the changed case, and the Windows file system matches folder names without
             ' regard to case, so both refer to the same folder.
-            Language = ChangeTextCase(Language, CaseIndicator)
+            Letter = ChangeTextCase(Letter, CaseIndicator)
 
             ' A throwaway 16x16 surface is used only to measure the text, because the final bitmap
             ' size depends on that measurement.
             LetterGraphics = Graphics.FromImage(New Bitmap(16, 16))
-            TextSize = LetterGraphics.MeasureString(Language, TextFont)
+            TextSize = LetterGraphics.MeasureString(Letter, TextFont)
             ' Adds 8 px to the measured width, then rounds up to an even number. For example, a
             ' measured width of 37.4 gives CInt(45.4) = 45, which is odd and becomes 46.
             TextWidth = CInt(TextSize.Width + 8)
@@ -73,14 +73,14 @@ Partial Public Class ProcessForm
             LetterGraphics.InterpolationMode = InterpolationMode.HighQualityBicubic
             LetterGraphics.CompositingQuality = CompositingQuality.Default
             LetterGraphics.TextRenderingHint = TextRenderingHint.AntiAlias
-            LetterGraphics.DrawString(Language, TextFont, TextBrush, LetterRectangle, TextStyle)
-            SaveAAI(LetterBitmap, Path & "\" & Language & "\icon.aai")
+            LetterGraphics.DrawString(Letter, TextFont, TextBrush, LetterRectangle, TextStyle)
+            SaveAAI(LetterBitmap, Path & "\" & Letter & "\icon.aai")
 
             ' The selected icon repeats the same measurement with the same font and text, so
             ' icon_sel.aai gets the same size as icon.aai and differs only in colour.
-            TextBrush = New SolidBrush(TextColor.ConvertFromString(Index.Attributes.GetNamedItem("selectedcolor").Value))
+            TextBrush = New SolidBrush(ColorConvert.ConvertFromString(Index.Attributes.GetNamedItem("selectedcolor").Value))
             LetterGraphics = Graphics.FromImage(New Bitmap(16, 16))
-            TextSize = LetterGraphics.MeasureString(Language, TextFont)
+            TextSize = LetterGraphics.MeasureString(Letter, TextFont)
             TextWidth = CInt(TextSize.Width + 8)
             TextHeight = CInt(TextSize.Height)
             If TextWidth Mod 2 <> 0 Then TextWidth += 1
@@ -91,8 +91,8 @@ Partial Public Class ProcessForm
             LetterGraphics.InterpolationMode = InterpolationMode.HighQualityBicubic
             LetterGraphics.CompositingQuality = CompositingQuality.Default
             LetterGraphics.TextRenderingHint = TextRenderingHint.AntiAlias
-            LetterGraphics.DrawString(Language, TextFont, TextBrush, LetterRectangle, TextStyle)
-            SaveAAI(LetterBitmap, Path & "\" & Language & "\icon_sel.aai")
+            LetterGraphics.DrawString(Letter, TextFont, TextBrush, LetterRectangle, TextStyle)
+            SaveAAI(LetterBitmap, Path & "\" & Letter & "\icon_sel.aai")
 
             LetterGraphics.Dispose()
             LetterBitmap.Dispose()
@@ -103,7 +103,7 @@ Partial Public Class ProcessForm
             If Path.Contains("\00\03") = True Then
                 'append the item entries of an existing dune_folder.txt
                 Try
-                    Reader = File.OpenText(Path & "\" & Language & "\dune_folder.txt")
+                    Reader = File.OpenText(Path & "\" & Letter & "\dune_folder.txt")
                     ' This first ReadLine is never used except to move past the first line.
                     ' dune_folder is overwritten below with everything after it, so the first line
                     ' of the old file is dropped.
@@ -140,7 +140,7 @@ Partial Public Class ProcessForm
                 Content &= "|system_files=*.aai,*.jpg"
                 ' The old item entries are appended after the generated settings, so they survive
                 ' each time this file is rewritten.
-                CreateDF(Path & "\" & Language, Content & dune_folder)
+                CreateDF(Path & "\" & Letter, Content & dune_folder)
             End If
 
             If Path.Contains("\00\05") = True Then
@@ -160,7 +160,7 @@ Partial Public Class ProcessForm
                 Content &= "|content_box_padding_left=0|content_box_padding_right=0|content_box_padding_top=0|content_box_padding_bottom=0"
                 Content &= "|paint_captions=no|paint_help_line=no|paint_path_box=no|paint_content_box_background=no|paint_scrollbar=no"
                 Content &= "|system_files=*.aai,*.jpg"
-                CreateDF(Path & "\" & Language, Content)
+                CreateDF(Path & "\" & Letter, Content)
             End If
 
             If Path.Contains("\00\06") = True Then
@@ -175,7 +175,7 @@ Partial Public Class ProcessForm
                 Content &= "|content_box_padding_left=0|content_box_padding_right=0|content_box_padding_top=0|content_box_padding_bottom=0"
                 Content &= "|paint_captions=no|paint_help_line=no|paint_path_box=no|paint_content_box_background=no|paint_scrollbar=no"
                 Content &= "|system_files=*.aai,*.jpg"
-                CreateDF(Path & "\" & Language, Content)
+                CreateDF(Path & "\" & Letter, Content)
             End If
         Next
     End Sub
@@ -191,7 +191,7 @@ Partial Public Class ProcessForm
         Dim TextBrush As SolidBrush
         Dim TextFont As Font
         Dim TextStyle As New StringFormat
-        Dim TextColor As New ColorConverter
+        Dim ColorConvert As New ColorConverter
         Dim TextRectangle As Rectangle
         Dim FontStyle As FontStyle
         Dim Text As String
@@ -236,7 +236,7 @@ Partial Public Class ProcessForm
                 Text = GetTextCase(N)
                 TextStyle = GetTextAlignment(N)
                 TextFont = New Font(GetFontFamily(N.Attributes.GetNamedItem("font").Value), CInt(N.Attributes.GetNamedItem("size").Value), FontStyle)
-                TextBrush = New SolidBrush(TextColor.ConvertFromString(N.Attributes.GetNamedItem("color").Value))
+                TextBrush = New SolidBrush(ColorConvert.ConvertFromString(N.Attributes.GetNamedItem("color").Value))
                 TextRectangle = New Rectangle(X, Y, Width, Height)
 
                 Select Case LCase(N.Attributes.GetNamedItem("type").Value)
@@ -280,7 +280,7 @@ Partial Public Class ProcessForm
         Dim TextBrush As SolidBrush
         Dim TextFont As Font
         Dim TextStyle As New StringFormat
-        Dim TextColor As New ColorConverter
+        Dim ColorConvert As New ColorConverter
         Dim TextRectangle As Rectangle
         Dim FontStyle As FontStyle
         Dim Text As String
@@ -331,7 +331,7 @@ Partial Public Class ProcessForm
                 Text = GetTextCase(N)
                 TextStyle = GetTextAlignment(N)
                 TextFont = New Font(GetFontFamily(N.Attributes.GetNamedItem("font").Value), CInt(N.Attributes.GetNamedItem("size").Value), FontStyle)
-                TextBrush = New SolidBrush(TextColor.ConvertFromString(N.Attributes.GetNamedItem("color").Value))
+                TextBrush = New SolidBrush(ColorConvert.ConvertFromString(N.Attributes.GetNamedItem("color").Value))
                 TextRectangle = New Rectangle(X, Y, Width, Height)
 
                 Select Case LCase(N.Attributes.GetNamedItem("type").Value)
@@ -373,10 +373,8 @@ Partial Public Class ProcessForm
     ''' <summary>
     ''' Builds the menu layer of Workspace\interface above the pages that processing writes, from
     ''' the settings, shortcuts and groups that Setup saves. The parts rebuilt here are emptied
-    ''' first, so a removed movie, saga or selection goes with them. The code names no folder for
-    ''' the recent movies and the selections: the plainest reading of the Categories flags
-    ''' (character 1, Recent, comes before 00\03 to 00\11) gives them 00\02, and the selections take
-    ''' the 00\01 left over.
+    ''' first, so a removed movie, saga or selection goes with them. The recent movies go to 00\02
+    ''' and the selections to 00\01.
     ''' </summary>
     Private Sub CreateMenus()
         Dim Root As String = My.Settings.Workspace & "\interface"

@@ -276,15 +276,15 @@ Partial Public Class ProcessForm
     End Sub
 
     Private Sub GetOFDB()
-        Dim IMDBID, OFDBtitel As String
+        Dim IMDBID, OFDBID As String
         Dim ofdbdoc As New XmlDocument
 
         Try
             If XmlInfo.SelectSingleNode("//info/plot").Attributes.GetNamedItem("language") Is Nothing Then
                 IMDBID = XmlInfo.SelectSingleNode("//info/imdb").InnerText
                 ofdbdoc.Load("http://ofdbgw.org/imdb2ofdb/" & IMDBID)
-                OFDBtitel = ofdbdoc.SelectSingleNode("//ofdbgw/resultat/ofdbid").InnerText
-                ofdbdoc.Load("http://ofdbgw.org/movie/" & OFDBtitel)
+                OFDBID = ofdbdoc.SelectSingleNode("//ofdbgw/resultat/ofdbid").InnerText
+                ofdbdoc.Load("http://ofdbgw.org/movie/" & OFDBID)
                 XmlInfo.SelectSingleNode("//info/plot").InnerText = ofdbdoc.SelectSingleNode("//ofdbgw/resultat/beschreibung").InnerText
                 XmlInfo.SelectSingleNode("//info/title").InnerText = ofdbdoc.SelectSingleNode("//ofdbgw/resultat/titel").InnerText
                 XmlInfo.SelectSingleNode("//info/sort_title").InnerText = ofdbdoc.SelectSingleNode("//ofdbgw/resultat/titel").InnerText

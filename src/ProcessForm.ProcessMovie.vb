@@ -16,9 +16,9 @@ Partial Public Class ProcessForm
         Dim ColorConvert As New ColorConverter 'Converts template color values to colors
         Dim TextAlignment As New StringFormat 'Alignment used when drawing text
         Dim TextSize As New SizeF 'Textsize (float) used by measureString
-        Dim LangAvailable As Boolean 'True if language is not empty
+        Dim ShowOriginalTitle As Boolean 'True if the original title is drawn
         UseDuration = True 'uses duration information from XML MediaInfo for use in the timebar in TVIX icons
-        Dim Title_old As String
+        Dim ItemText As String
 
         ' Folder holds poster.jpg, fanart.jpg and preview.jpg for this item. IPath receives the
         ' icon, background and player settings.
@@ -88,7 +88,7 @@ Partial Public Class ProcessForm
             Dim ImageX, ImageY As Integer 'position in poster image where the cover image starts (top left corner)
             Dim ImageWidth, ImageHeight As Integer 'width and height of cover image
             Dim CaseWidth, CaseHeight As Integer 'width and height of case image
-            Dim CaseFile As String 'image file to draw: case image or template icon
+            Dim ImageFile As String 'image file to draw: case image or template icon
 
             If My.Settings.UseCase And My.Settings.Profile = 0 Then
                 'Create poster image using case template
@@ -120,9 +120,9 @@ Partial Public Class ProcessForm
                 Try 'Draw case file
                     ' The case image is picked by the media source, with case_default.png as
                     ' fallback. It is drawn after the cover so that it lies on top.
-                    CaseFile = GetImage("case_" & XmlInfo.SelectSingleNode("//mediainfo/source").InnerText & ".png") 'Get case file based on source from monger package
-                    If Not File.Exists(CaseFile) Then CaseFile = GetImage("case_default.png")
-                    Graphs.DrawImage(Image.FromFile(NativePath(CaseFile)), BorderWidth, BorderWidth, CaseWidth, CaseHeight)
+                    ImageFile = GetImage("case_" & XmlInfo.SelectSingleNode("//mediainfo/source").InnerText & ".png") 'Get case file based on source from monger package
+                    If Not File.Exists(ImageFile) Then ImageFile = GetImage("case_default.png")
+                    Graphs.DrawImage(Image.FromFile(NativePath(ImageFile)), BorderWidth, BorderWidth, CaseWidth, CaseHeight)
                 Catch DrawErr As Exception
                 End Try
             Else
@@ -207,15 +207,15 @@ Partial Public Class ProcessForm
 
             ' Images are drawn in template order, so later elements cover earlier ones. Each
             ' element has its own Try, so a missing attribute or file skips only that element.
-            For Each TXMLS As XmlNode In CurrentTemplate.Xml.SelectNodes("//template/movie/synopsis/image")
+            For Each TemplateNode As XmlNode In CurrentTemplate.Xml.SelectNodes("//template/movie/synopsis/image")
 
                 Try
-                    ImageX = TXMLS.Attributes.GetNamedItem("x").Value
-                    ImageY = TXMLS.Attributes.GetNamedItem("y").Value
-                    ImageWidth = TXMLS.Attributes.GetNamedItem("width").Value
-                    ImageHeight = TXMLS.Attributes.GetNamedItem("height").Value
+                    ImageX = TemplateNode.Attributes.GetNamedItem("x").Value
+                    ImageY = TemplateNode.Attributes.GetNamedItem("y").Value
+                    ImageWidth = TemplateNode.Attributes.GetNamedItem("width").Value
+                    ImageHeight = TemplateNode.Attributes.GetNamedItem("height").Value
                     ' Type matching ignores case.
-                    Select Case LCase(TXMLS.Attributes.GetNamedItem("type").Value)
+                    Select Case LCase(TemplateNode.Attributes.GetNamedItem("type").Value)
                         Case "poster" 'Cover image
                             Try
                                 ' Poster is the finished case or framed poster built above.
@@ -232,7 +232,7 @@ Partial Public Class ProcessForm
                         Case "static" 'Static image
                             Try
                                 ' The element text is a file path relative to the template folder.
-                                GraphicsObject.DrawImage(Image.FromFile(NativePath(CurrentTemplate.Path & "\" & TXMLS.InnerText)), ImageX, ImageY, ImageWidth, ImageHeight)
+                                GraphicsObject.DrawImage(Image.FromFile(NativePath(CurrentTemplate.Path & "\" & TemplateNode.InnerText)), ImageX, ImageY, ImageWidth, ImageHeight)
                             Catch ex As Exception
                             End Try
                         Case "vcodec" 'Video codec icon
@@ -240,27 +240,27 @@ Partial Public Class ProcessForm
                                 ' Icon files are named after the media info value plus ".png" in
                                 ' the template folder. A value without a matching file draws
                                 ' nothing.
-                                CaseFile = CurrentTemplate.Path & "\" & XmlInfo.SelectSingleNode("//mediainfo/video/codec").InnerText & ".png"
+                                ImageFile = CurrentTemplate.Path & "\" & XmlInfo.SelectSingleNode("//mediainfo/video/codec").InnerText & ".png"
                                 Try
-                                    GraphicsObject.DrawImage(Image.FromFile(NativePath(CaseFile)), ImageX, ImageY, ImageWidth, ImageHeight)
+                                    GraphicsObject.DrawImage(Image.FromFile(NativePath(ImageFile)), ImageX, ImageY, ImageWidth, ImageHeight)
                                 Catch ex As Exception
                                 End Try
                             Catch ex As Exception
                             End Try
                         Case "acodec" 'Audio codec icon
                             Try
-                                CaseFile = CurrentTemplate.Path & "\" & XmlInfo.SelectSingleNode("//mediainfo/audio/codec").InnerText & ".png"
+                                ImageFile = CurrentTemplate.Path & "\" & XmlInfo.SelectSingleNode("//mediainfo/audio/codec").InnerText & ".png"
                                 Try
-                                    GraphicsObject.DrawImage(Image.FromFile(NativePath(CaseFile)), ImageX, ImageY, ImageWidth, ImageHeight)
+                                    GraphicsObject.DrawImage(Image.FromFile(NativePath(ImageFile)), ImageX, ImageY, ImageWidth, ImageHeight)
                                 Catch ex As Exception
                                 End Try
                             Catch ex As Exception
                             End Try
                         Case "format" 'File format icon
                             Try
-                                CaseFile = CurrentTemplate.Path & "\" & XmlInfo.SelectSingleNode("//mediainfo/format").InnerText & ".png"
+                                ImageFile = CurrentTemplate.Path & "\" & XmlInfo.SelectSingleNode("//mediainfo/format").InnerText & ".png"
                                 Try
-                                    GraphicsObject.DrawImage(Image.FromFile(NativePath(CaseFile)), ImageX, ImageY, ImageWidth, ImageHeight)
+                                    GraphicsObject.DrawImage(Image.FromFile(NativePath(ImageFile)), ImageX, ImageY, ImageWidth, ImageHeight)
                                 Catch ex As Exception
                                 End Try
                             Catch ex As Exception
@@ -270,27 +270,27 @@ Partial Public Class ProcessForm
                                 ' A "," is turned into ".", the only decimal mark Val reads, and the
                                 ' value is rounded to a whole number to name the icon. 7.6 and 7,6
                                 ' give 8.png. Math.Round rounds halves to even, so 6.5 gives 6.png.
-                                CaseFile = CurrentTemplate.Path & "\" & Math.Round(Val(XmlInfo.SelectSingleNode("//info/rating").InnerText.Replace(",", ".")), 0) & ".png"
+                                ImageFile = CurrentTemplate.Path & "\" & Math.Round(Val(XmlInfo.SelectSingleNode("//info/rating").InnerText.Replace(",", ".")), 0) & ".png"
                                 Try
-                                    GraphicsObject.DrawImage(Image.FromFile(NativePath(CaseFile)), ImageX, ImageY, ImageWidth, ImageHeight)
+                                    GraphicsObject.DrawImage(Image.FromFile(NativePath(ImageFile)), ImageX, ImageY, ImageWidth, ImageHeight)
                                 Catch ex As Exception
                                 End Try
                             Catch ex As Exception
                             End Try
                         Case "channels" 'Nr of channels icon
                             Try
-                                CaseFile = CurrentTemplate.Path & "\" & XmlInfo.SelectSingleNode("//mediainfo/audio/channels").InnerText & ".png"
+                                ImageFile = CurrentTemplate.Path & "\" & XmlInfo.SelectSingleNode("//mediainfo/audio/channels").InnerText & ".png"
                                 Try
-                                    GraphicsObject.DrawImage(Image.FromFile(NativePath(CaseFile)), ImageX, ImageY, ImageWidth, ImageHeight)
+                                    GraphicsObject.DrawImage(Image.FromFile(NativePath(ImageFile)), ImageX, ImageY, ImageWidth, ImageHeight)
                                 Catch ex As Exception
                                 End Try
                             Catch ex As Exception
                             End Try
                         Case "resolution" 'Resolution icon
                             Try
-                                CaseFile = CurrentTemplate.Path & "\" & XmlInfo.SelectSingleNode("//mediainfo/video/resolution").InnerText & ".png"
+                                ImageFile = CurrentTemplate.Path & "\" & XmlInfo.SelectSingleNode("//mediainfo/video/resolution").InnerText & ".png"
                                 Try
-                                    GraphicsObject.DrawImage(Image.FromFile(NativePath(CaseFile)), ImageX, ImageY, ImageWidth, ImageHeight)
+                                    GraphicsObject.DrawImage(Image.FromFile(NativePath(ImageFile)), ImageX, ImageY, ImageWidth, ImageHeight)
                                 Catch ex As Exception
                                 End Try
                             Catch ex As Exception
@@ -300,57 +300,57 @@ Partial Public Class ProcessForm
                                 ' The ratio becomes a file name: ":" turns into "_" and "_1" is
                                 ' removed, so "2.35:1" looks up 2.35.png and "16:9" looks up
                                 ' 16_9.png.
-                                Title_old = XmlInfo.SelectSingleNode("//mediainfo/video/aspectratio").InnerText.Replace(":", "_").Replace("_1", "")
-                                CaseFile = CurrentTemplate.Path & "\" & Title_old & ".png"
+                                ItemText = XmlInfo.SelectSingleNode("//mediainfo/video/aspectratio").InnerText.Replace(":", "_").Replace("_1", "")
+                                ImageFile = CurrentTemplate.Path & "\" & ItemText & ".png"
                                 Try
-                                    GraphicsObject.DrawImage(Image.FromFile(NativePath(CaseFile)), ImageX, ImageY, ImageWidth, ImageHeight)
+                                    GraphicsObject.DrawImage(Image.FromFile(NativePath(ImageFile)), ImageX, ImageY, ImageWidth, ImageHeight)
                                 Catch ex As Exception
                                 End Try
                             Catch ex As Exception
                             End Try
                         Case "framerate" 'Framerate icon
                             Try
-                                CaseFile = CurrentTemplate.Path & "\" & XmlInfo.SelectSingleNode("//mediainfo/video/framerate").InnerText & ".png"
+                                ImageFile = CurrentTemplate.Path & "\" & XmlInfo.SelectSingleNode("//mediainfo/video/framerate").InnerText & ".png"
                                 Try
-                                    GraphicsObject.DrawImage(Image.FromFile(NativePath(CaseFile)), ImageX, ImageY, ImageWidth, ImageHeight)
+                                    GraphicsObject.DrawImage(Image.FromFile(NativePath(ImageFile)), ImageX, ImageY, ImageWidth, ImageHeight)
                                 Catch ex As Exception
                                 End Try
                             Catch ex As Exception
                             End Try
                         Case "frequency" 'Frequency icon
                             Try
-                                Title_old = XmlInfo.SelectSingleNode("//mediainfo/video/framerate").InnerText
+                                ItemText = XmlInfo.SelectSingleNode("//mediainfo/video/framerate").InnerText
                                 ' The range test compares strings, not numbers: "29.970" lies
                                 ' between "25" and "30" as text. Only interlaced resolutions
                                 ' (ending in "i") in that range are doubled, e.g. 1080i at 25
                                 ' gives 50 Hz and at 29.970 gives 59.94 Hz.
-                                If XmlInfo.SelectSingleNode("//mediainfo/video/resolution").InnerText.EndsWith("i") And Title_old <= "30" And Title_old >= "25" Then
+                                If XmlInfo.SelectSingleNode("//mediainfo/video/resolution").InnerText.EndsWith("i") And ItemText <= "30" And ItemText >= "25" Then
                                     'If resolution type is interlaced and framerate between 25 and 30 then double to account for interlace
                                     Try
                                         ' "{0:n2}" formats with the current culture. If CDbl
                                         ' cannot read the value as given, the retry swaps "." for
                                         ' "," for cultures that use a decimal comma.
-                                        Title_old = String.Format("{0:n2}", CDbl(Title_old) * 2)
+                                        ItemText = String.Format("{0:n2}", CDbl(ItemText) * 2)
                                     Catch ex As Exception
-                                        Title_old = String.Format("{0:n2}", CDbl(Title_old.Replace(".", ",")) * 2)
+                                        ItemText = String.Format("{0:n2}", CDbl(ItemText.Replace(".", ",")) * 2)
                                     End Try
                                 End If
                                 Try
                                     ' Drops the last three characters when the value ends in "00",
                                     ' so "50.00" becomes "50" before "hz.png" is appended. "59.94"
                                     ' stays and gives "59.94hz.png".
-                                    If Title_old.EndsWith("00") Then Title_old = Title_old.Substring(0, Len(Title_old) - 3) 'Ensure that only 2 zeroes are present at the end
+                                    If ItemText.EndsWith("00") Then ItemText = ItemText.Substring(0, Len(ItemText) - 3) 'Ensure that only 2 zeroes are present at the end
                                 Catch ex As Exception
                                 End Try
-                                CaseFile = CurrentTemplate.Path & "\" & Title_old & "hz.png"
+                                ImageFile = CurrentTemplate.Path & "\" & ItemText & "hz.png"
                                 Try
-                                    GraphicsObject.DrawImage(Image.FromFile(NativePath(CaseFile)), ImageX, ImageY, ImageWidth, ImageHeight)
+                                    GraphicsObject.DrawImage(Image.FromFile(NativePath(ImageFile)), ImageX, ImageY, ImageWidth, ImageHeight)
                                 Catch ex As Exception
                                 End Try
                             Catch ex As Exception
                             End Try
                         Case "certification" 'Certification/rating icon
-                            CaseFile = Nothing
+                            ImageFile = Nothing
                             Try
                                 ' GetString("0") is compared with "en". In that case the
                                 ' Certification setting chooses the gb_ (0) or us_ prefix;
@@ -360,15 +360,15 @@ Partial Public Class ProcessForm
                                 If GetString("0") = "en" Then
                                     'If language is English use either GB or US certification icon according to settings
                                     If My.Settings.Certification = 0 Then
-                                        CaseFile = GetImage("gb_" & XmlInfo.SelectSingleNode("//info/certification").InnerText.Trim("-"c) & ".png")
+                                        ImageFile = GetImage("gb_" & XmlInfo.SelectSingleNode("//info/certification").InnerText.Trim("-"c) & ".png")
                                     Else
-                                        CaseFile = GetImage("us_" & XmlInfo.SelectSingleNode("//info/certification").InnerText.Trim("-"c) & ".png")
+                                        ImageFile = GetImage("us_" & XmlInfo.SelectSingleNode("//info/certification").InnerText.Trim("-"c) & ".png")
                                     End If
                                 Else
                                     'If language is not English use language-specific certification icon
-                                    CaseFile = GetImage(GetString("0") & "_" & XmlInfo.SelectSingleNode("//info/certification").InnerText.Trim("-"c) & ".png")
+                                    ImageFile = GetImage(GetString("0") & "_" & XmlInfo.SelectSingleNode("//info/certification").InnerText.Trim("-"c) & ".png")
                                 End If
-                                GraphicsObject.DrawImage(Image.FromFile(NativePath(CaseFile)), ImageX, ImageY, ImageWidth, ImageHeight)
+                                GraphicsObject.DrawImage(Image.FromFile(NativePath(ImageFile)), ImageX, ImageY, ImageWidth, ImageHeight)
                             Catch ex As Exception
                             End Try
                         Case "country" 'Country flag
@@ -377,7 +377,7 @@ Partial Public Class ProcessForm
                                 Dim X As XmlNode
                                 Try
                                     ' Without a count attribute, up to 99 flags are drawn.
-                                    I = TXMLS.Attributes.GetNamedItem("count").Value
+                                    I = TemplateNode.Attributes.GetNamedItem("count").Value
                                 Catch ex As Exception
                                     I = 99
                                 End Try
@@ -387,21 +387,21 @@ Partial Public Class ProcessForm
                                     'Multiple countries may be present. Each flag is positioned one after each other according to settings.
                                     'Maximum number of flags may be selected. The "for each" exits when all selected flags have been drawn
                                     'or all the flags have been drawn. 
-                                    CaseFile = GetImage("flag_" & X.InnerText.Trim() & ".png")
-                                    GraphicsObject.DrawImage(Image.FromFile(NativePath(CaseFile)), ImageX, ImageY, ImageWidth, ImageHeight)
+                                    ImageFile = GetImage("flag_" & X.InnerText.Trim() & ".png")
+                                    GraphicsObject.DrawImage(Image.FromFile(NativePath(ImageFile)), ImageX, ImageY, ImageWidth, ImageHeight)
                                     Try
                                         ' Each flag moves the next one by the spacing: down for
                                         ' "vertical", right otherwise. Without a direction, the
                                         ' catch moves right. Without a spacing that catch throws
                                         ' as well, the outer Try ends the loop, and only the first
                                         ' flag is drawn.
-                                        If LCase(TXMLS.Attributes.GetNamedItem("direction").Value) = "vertical" Then
-                                            ImageY += CDbl(TXMLS.Attributes.GetNamedItem("spacing").Value)
+                                        If LCase(TemplateNode.Attributes.GetNamedItem("direction").Value) = "vertical" Then
+                                            ImageY += CDbl(TemplateNode.Attributes.GetNamedItem("spacing").Value)
                                         Else
-                                            ImageX += CDbl(TXMLS.Attributes.GetNamedItem("spacing").Value)
+                                            ImageX += CDbl(TemplateNode.Attributes.GetNamedItem("spacing").Value)
                                         End If
                                     Catch ex As Exception 'horizontal
-                                        ImageX += CDbl(TXMLS.Attributes.GetNamedItem("spacing").Value)
+                                        ImageX += CDbl(TemplateNode.Attributes.GetNamedItem("spacing").Value)
                                     End Try
                                     I -= 1
                                     If I <= 0 Then Exit For
@@ -415,64 +415,64 @@ Partial Public Class ProcessForm
             Next
 
             ' Text is drawn after all images, so it always lies above them.
-            For Each TXMLS As XmlNode In CurrentTemplate.Xml.SelectNodes("//template/movie/synopsis/text")
+            For Each TemplateNode As XmlNode In CurrentTemplate.Xml.SelectNodes("//template/movie/synopsis/text")
                 'Draw eatch textual item as per template definition
                 Try
-                    ImageX = TXMLS.Attributes.GetNamedItem("x").Value
-                    ImageY = TXMLS.Attributes.GetNamedItem("y").Value
-                    ImageWidth = TXMLS.Attributes.GetNamedItem("width").Value
-                    ImageHeight = TXMLS.Attributes.GetNamedItem("height").Value
+                    ImageX = TemplateNode.Attributes.GetNamedItem("x").Value
+                    ImageY = TemplateNode.Attributes.GetNamedItem("y").Value
+                    ImageWidth = TemplateNode.Attributes.GetNamedItem("width").Value
+                    ImageHeight = TemplateNode.Attributes.GetNamedItem("height").Value
 
-                    Dim TextStyle As FontStyle = GetTextStyle(TXMLS)
-                    Dim TextCase As String = GetTextCase(TXMLS)
-                    TextAlignment = GetTextAlignment(TXMLS)
+                    Dim TextStyle As FontStyle = GetTextStyle(TemplateNode)
+                    Dim TextCase As String = GetTextCase(TemplateNode)
+                    TextAlignment = GetTextAlignment(TemplateNode)
                     ' Fonts come from FontCollection by index, and the size attribute is rounded
                     ' to a whole number.
-                    Dim FontObject As New Font(GetFontFamily(TXMLS.Attributes.GetNamedItem("font").Value), CInt(TXMLS.Attributes.GetNamedItem("size").Value), TextStyle)
+                    Dim FontObject As New Font(GetFontFamily(TemplateNode.Attributes.GetNamedItem("font").Value), CInt(TemplateNode.Attributes.GetNamedItem("size").Value), TextStyle)
                     ' ColorConverter accepts color names as well as "#RRGGBB" style values.
-                    Dim FontBrush As New SolidBrush(CType(ColorConvert.ConvertFromString(TXMLS.Attributes.GetNamedItem("color").Value), System.Drawing.Color))
+                    Dim FontBrush As New SolidBrush(CType(ColorConvert.ConvertFromString(TemplateNode.Attributes.GetNamedItem("color").Value), System.Drawing.Color))
                     Dim TextBox As New RectangleF(ImageX, ImageY, ImageWidth, ImageHeight)
-                    Select Case LCase(TXMLS.Attributes.GetNamedItem("type").Value)
+                    Select Case LCase(TemplateNode.Attributes.GetNamedItem("type").Value)
                         Case "static"
                             Try
                                 ' Static text is drawn only when its lowercased language attribute
                                 ' equals GetString("0"), so a template can hold one static element
                                 ' per language.
-                                If GetString("0") = LCase(TXMLS.Attributes.GetNamedItem("language").Value) Then
-                                    Title_old = ChangeTextCase(TXMLS.InnerText, TextCase)
+                                If GetString("0") = LCase(TemplateNode.Attributes.GetNamedItem("language").Value) Then
+                                    ItemText = ChangeTextCase(TemplateNode.InnerText, TextCase)
                                     TextAlignment.Trimming = StringTrimming.EllipsisWord
-                                    GraphicsObject.DrawString(Title_old, FontObject, FontBrush, TextBox, TextAlignment)
+                                    GraphicsObject.DrawString(ItemText, FontObject, FontBrush, TextBox, TextAlignment)
                                 End If
                             Catch ex As Exception
                             End Try
                         Case "title"
                             Try
-                                Title_old = ChangeTextCase(XmlInfo.SelectSingleNode("//info/title").InnerText, TextCase)
+                                ItemText = ChangeTextCase(XmlInfo.SelectSingleNode("//info/title").InnerText, TextCase)
                                 TextAlignment.Trimming = StringTrimming.EllipsisWord
-                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, TextBox, TextAlignment)
+                                GraphicsObject.DrawString(ItemText, FontObject, FontBrush, TextBox, TextAlignment)
                             Catch ex As Exception
                             End Try
                         Case "originaltitle"
                             Try
-                                Title_old = ChangeTextCase(XmlInfo.SelectSingleNode("//info/original_title").InnerText, TextCase)
+                                ItemText = ChangeTextCase(XmlInfo.SelectSingleNode("//info/original_title").InnerText, TextCase)
                                 Try
-                                    If TXMLS.Attributes.GetNamedItem("permanent").Value = "yes" Then
-                                        LangAvailable = True
-                                    ElseIf Title_old = XmlInfo.SelectSingleNode("//info/title").InnerText Then
-                                        LangAvailable = False
+                                    If TemplateNode.Attributes.GetNamedItem("permanent").Value = "yes" Then
+                                        ShowOriginalTitle = True
+                                    ElseIf ItemText = XmlInfo.SelectSingleNode("//info/title").InnerText Then
+                                        ShowOriginalTitle = False
                                     Else
-                                        LangAvailable = True
+                                        ShowOriginalTitle = True
                                     End If
                                 Catch ex As Exception
                                     ' This catch is reached when the permanent attribute is
                                     ' absent, so without it the original title is always drawn. A
                                     ' title equal to the main title is left out only when the
                                     ' attribute is present and not "yes".
-                                    LangAvailable = True
+                                    ShowOriginalTitle = True
                                 End Try
-                                If LangAvailable Then
+                                If ShowOriginalTitle Then
                                     TextAlignment.Trimming = StringTrimming.EllipsisWord
-                                    GraphicsObject.DrawString(Title_old, FontObject, FontBrush, TextBox, TextAlignment)
+                                    GraphicsObject.DrawString(ItemText, FontObject, FontBrush, TextBox, TextAlignment)
                                 End If
                             Catch ex As Exception
                             End Try
@@ -482,34 +482,34 @@ Partial Public Class ProcessForm
                                 Try
                                     ' Genres default to " / " as separator, while director,
                                     ' studios and cast default to ", ".
-                                    S = TXMLS.Attributes.GetNamedItem("separator").Value
+                                    S = TemplateNode.Attributes.GetNamedItem("separator").Value
                                 Catch ex As Exception
                                     S = " / "
                                 End Try
                                 Dim D As String
                                 Try
-                                    D = TXMLS.Attributes.GetNamedItem("direction").Value
+                                    D = TemplateNode.Attributes.GetNamedItem("direction").Value
                                 Catch ex As Exception
                                     D = "horizontal"
                                 End Try
                                 Dim X As XmlNode
-                                Title_old = ""
+                                ItemText = ""
                                 For Each X In XmlInfo.SelectNodes("//genre")
-                                    Title_old &= X.InnerText.Trim() & S
+                                    ItemText &= X.InnerText.Trim() & S
                                 Next
                                 ' Every entry was followed by the separator, and cutting at the
                                 ' last separator drops the trailing one: "Drama / Crime / "
                                 ' becomes "Drama / Crime". With no entries, LastIndexOf gives -1,
                                 ' Substring throws and the element is skipped.
-                                Title_old = Title_old.Substring(0, Title_old.LastIndexOf(S))
-                                Title_old = ChangeTextCase(Title_old, TextCase)
+                                ItemText = ItemText.Substring(0, ItemText.LastIndexOf(S))
+                                ItemText = ChangeTextCase(ItemText, TextCase)
 
                                 Dim SPC As Integer
                                 Dim MRL As Integer
                                 Dim C As Integer
 
                                 If D = "vertical" Then
-                                    SPC = TXMLS.Attributes.GetNamedItem("spacing").Value
+                                    SPC = TemplateNode.Attributes.GetNamedItem("spacing").Value
                                     ' The vertical layout uses the same line budget as the plot:
                                     ' height 200 and spacing 40 give MRL 4, and the loop stops
                                     ' after the fifth entry. Direction is compared here
@@ -523,7 +523,7 @@ Partial Public Class ProcessForm
                                     ' Split uses the whole separator string. Each entry gets its
                                     ' own box, one font height tall, placed C times the spacing
                                     ' below the top.
-                                    For Each I As String In Split(Title_old, S)
+                                    For Each I As String In Split(ItemText, S)
                                         GraphicsObject.DrawString(I, FontObject, FontBrush, New RectangleF(ImageX, ImageY + (C * SPC), ImageWidth, FontObject.Height), TextAlignment)
                                         C += 1
                                         If C > MRL Then
@@ -535,8 +535,8 @@ Partial Public Class ProcessForm
 
                                     TextSize.Width = ImageWidth
                                     TextSize.Height = ImageHeight
-                                    GraphicsObject.MeasureString(Title_old, FontObject, TextSize, TextAlignment, CC, CL)
-                                    If CC < Title_old.Length Then
+                                    GraphicsObject.MeasureString(ItemText, FontObject, TextSize, TextAlignment, CC, CL)
+                                    If CC < ItemText.Length Then
                                         ' When not everything fits, CC is cut back to the last
                                         ' separator inside the part that fits, so only whole
                                         ' entries are drawn; the expression reduces to that
@@ -545,17 +545,17 @@ Partial Public Class ProcessForm
                                         ' "Drama / Crime". If the fitting part holds no separator,
                                         ' the index is -1, Substring throws and the element is
                                         ' skipped.
-                                        CC = CC - (CC - Title_old.Substring(0, CC).LastIndexOf(S))
+                                        CC = CC - (CC - ItemText.Substring(0, CC).LastIndexOf(S))
                                     End If
-                                    GraphicsObject.DrawString(Title_old.Substring(0, CC), FontObject, FontBrush, TextBox, TextAlignment)
+                                    GraphicsObject.DrawString(ItemText.Substring(0, CC), FontObject, FontBrush, TextBox, TextAlignment)
                                 End If
                             Catch ex As Exception
                             End Try
                         Case "year"
                             Try
-                                Title_old = XmlInfo.SelectSingleNode("//info/year").InnerText
+                                ItemText = XmlInfo.SelectSingleNode("//info/year").InnerText
                                 TextAlignment.Trimming = StringTrimming.EllipsisWord
-                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, TextBox, TextAlignment)
+                                GraphicsObject.DrawString(ItemText, FontObject, FontBrush, TextBox, TextAlignment)
                             Catch ex As Exception
                             End Try
                         Case "runtime"
@@ -563,59 +563,59 @@ Partial Public Class ProcessForm
                                 Dim TS As TimeSpan = TimeSpan.FromMinutes(Val(XmlInfo.SelectSingleNode("//info/runtime").InnerText))
                                 ' 105 minutes gives "1h45". Minutes always have two digits, so 65
                                 ' gives "1h05".
-                                Title_old = TS.Hours & "h" & String.Format("{0:00}", TS.Minutes)
+                                ItemText = TS.Hours & "h" & String.Format("{0:00}", TS.Minutes)
                                 ' The integer sum is used as a condition, so a runtime of zero, or
                                 ' one that Val reads as 0, draws nothing.
                                 If TS.Hours + TS.Minutes Then
                                     TextAlignment.Trimming = StringTrimming.EllipsisWord
-                                    GraphicsObject.DrawString(ChangeTextCase(Title_old, TextCase), FontObject, FontBrush, TextBox, TextAlignment)
+                                    GraphicsObject.DrawString(ChangeTextCase(ItemText, TextCase), FontObject, FontBrush, TextBox, TextAlignment)
                                 End If
                             Catch ex As Exception
                             End Try
                         Case "rating"
                             Try
-                                Title_old = XmlInfo.SelectSingleNode("//info/rating").InnerText
+                                ItemText = XmlInfo.SelectSingleNode("//info/rating").InnerText
                                 TextAlignment.Trimming = StringTrimming.EllipsisWord
-                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, TextBox, TextAlignment)
+                                GraphicsObject.DrawString(ItemText, FontObject, FontBrush, TextBox, TextAlignment)
                             Catch ex As Exception
                             End Try
                         Case "director"
                             Try
                                 Dim S As String
                                 Try
-                                    S = TXMLS.Attributes.GetNamedItem("separator").Value
+                                    S = TemplateNode.Attributes.GetNamedItem("separator").Value
                                 Catch ex As Exception
                                     S = ", "
                                 End Try
                                 Dim D As String
                                 Try
-                                    D = TXMLS.Attributes.GetNamedItem("direction").Value
+                                    D = TemplateNode.Attributes.GetNamedItem("direction").Value
                                 Catch ex As Exception
                                     D = "horizontal"
                                 End Try
                                 Dim X As XmlNode
-                                Title_old = ""
+                                ItemText = ""
                                 For Each X In XmlInfo.SelectNodes("//director")
-                                    Title_old &= X.InnerText.Trim() & S
+                                    ItemText &= X.InnerText.Trim() & S
                                 Next
                                 ' Drops the trailing separator; with no directors, Substring
                                 ' throws and the element is skipped.
-                                Title_old = Title_old.Substring(0, Title_old.LastIndexOf(S))
-                                Title_old = ChangeTextCase(Title_old, TextCase)
+                                ItemText = ItemText.Substring(0, ItemText.LastIndexOf(S))
+                                ItemText = ChangeTextCase(ItemText, TextCase)
 
                                 Dim SPC As Integer
                                 Dim MRL As Integer
                                 Dim C As Integer
 
                                 If D = "vertical" Then
-                                    SPC = TXMLS.Attributes.GetNamedItem("spacing").Value
+                                    SPC = TemplateNode.Attributes.GetNamedItem("spacing").Value
                                     MRL = Fix(ImageHeight / SPC) - 1
                                     TextSize.Width = ImageWidth
                                     TextSize.Height = SPC
                                     C = 0
                                     TextAlignment.Trimming = StringTrimming.EllipsisWord
 
-                                    For Each I As String In Split(Title_old, S)
+                                    For Each I As String In Split(ItemText, S)
                                         GraphicsObject.DrawString(I, FontObject, FontBrush, New RectangleF(ImageX, ImageY + (C * SPC), ImageWidth, FontObject.Height), TextAlignment)
                                         C += 1
                                         If C > MRL Then
@@ -627,14 +627,14 @@ Partial Public Class ProcessForm
 
                                     TextSize.Width = ImageWidth
                                     TextSize.Height = ImageHeight
-                                    GraphicsObject.MeasureString(Title_old, FontObject, TextSize, TextAlignment, CC, CL)
-                                    If CC < Title_old.Length Then
+                                    GraphicsObject.MeasureString(ItemText, FontObject, TextSize, TextAlignment, CC, CL)
+                                    If CC < ItemText.Length Then
                                         ' Same cut-back as for genres: the text ends before the
                                         ' last separator that fits, so a name is never split. With
                                         ' no separator in the fitting part, nothing is drawn.
-                                        CC = CC - (CC - Title_old.Substring(0, CC).LastIndexOf(S))
+                                        CC = CC - (CC - ItemText.Substring(0, CC).LastIndexOf(S))
                                     End If
-                                    GraphicsObject.DrawString(Title_old.Substring(0, CC), FontObject, FontBrush, TextBox, TextAlignment)
+                                    GraphicsObject.DrawString(ItemText.Substring(0, CC), FontObject, FontBrush, TextBox, TextAlignment)
                                 End If
                             Catch ex As Exception
                             End Try
@@ -642,39 +642,39 @@ Partial Public Class ProcessForm
                             Try
                                 Dim S As String
                                 Try
-                                    S = TXMLS.Attributes.GetNamedItem("separator").Value
+                                    S = TemplateNode.Attributes.GetNamedItem("separator").Value
                                 Catch ex As Exception
                                     S = ", "
                                 End Try
                                 Dim D As String
                                 Try
-                                    D = TXMLS.Attributes.GetNamedItem("direction").Value
+                                    D = TemplateNode.Attributes.GetNamedItem("direction").Value
                                 Catch ex As Exception
                                     D = "horizontal"
                                 End Try
                                 Dim X As XmlNode
-                                Title_old = ""
+                                ItemText = ""
                                 For Each X In XmlInfo.SelectNodes("//studio")
-                                    Title_old &= X.InnerText.Trim() & S
+                                    ItemText &= X.InnerText.Trim() & S
                                 Next
                                 ' Drops the trailing separator; with no studios, Substring throws
                                 ' and the element is skipped.
-                                Title_old = Title_old.Substring(0, Title_old.LastIndexOf(S))
-                                Title_old = ChangeTextCase(Title_old, TextCase)
+                                ItemText = ItemText.Substring(0, ItemText.LastIndexOf(S))
+                                ItemText = ChangeTextCase(ItemText, TextCase)
 
                                 Dim SPC As Integer
                                 Dim MRL As Integer
                                 Dim C As Integer
 
                                 If D = "vertical" Then
-                                    SPC = TXMLS.Attributes.GetNamedItem("spacing").Value
+                                    SPC = TemplateNode.Attributes.GetNamedItem("spacing").Value
                                     MRL = Fix(ImageHeight / SPC) - 1
                                     TextSize.Width = ImageWidth
                                     TextSize.Height = SPC
                                     C = 0
                                     TextAlignment.Trimming = StringTrimming.EllipsisWord
 
-                                    For Each I As String In Split(Title_old, S)
+                                    For Each I As String In Split(ItemText, S)
                                         GraphicsObject.DrawString(I, FontObject, FontBrush, New RectangleF(ImageX, ImageY + (C * SPC), ImageWidth, FontObject.Height), TextAlignment)
                                         C += 1
                                         If C > MRL Then
@@ -686,21 +686,21 @@ Partial Public Class ProcessForm
 
                                     TextSize.Width = ImageWidth
                                     TextSize.Height = ImageHeight
-                                    GraphicsObject.MeasureString(Title_old, FontObject, TextSize, TextAlignment, CC, CL)
-                                    If CC < Title_old.Length Then
+                                    GraphicsObject.MeasureString(ItemText, FontObject, TextSize, TextAlignment, CC, CL)
+                                    If CC < ItemText.Length Then
                                         ' Same cut-back as for genres: only whole entries up to
                                         ' the last fitting separator are drawn.
-                                        CC = CC - (CC - Title_old.Substring(0, CC).LastIndexOf(S))
+                                        CC = CC - (CC - ItemText.Substring(0, CC).LastIndexOf(S))
                                     End If
-                                    GraphicsObject.DrawString(Title_old.Substring(0, CC), FontObject, FontBrush, TextBox, TextAlignment)
+                                    GraphicsObject.DrawString(ItemText.Substring(0, CC), FontObject, FontBrush, TextBox, TextAlignment)
                                 End If
                             Catch ex As Exception
                             End Try
                         Case "tagline"
                             Try
-                                Title_old = ChangeTextCase(XmlInfo.SelectSingleNode("//info/tagline").InnerText, TextCase)
+                                ItemText = ChangeTextCase(XmlInfo.SelectSingleNode("//info/tagline").InnerText, TextCase)
                                 TextAlignment.Trimming = StringTrimming.EllipsisWord
-                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, TextBox, TextAlignment)
+                                GraphicsObject.DrawString(ItemText, FontObject, FontBrush, TextBox, TextAlignment)
                             Catch ex As Exception
                             End Try
                         Case "saga"
@@ -708,48 +708,48 @@ Partial Public Class ProcessForm
                                 ' The saga name comes from the saga whose movie entry in XmlGroups
                                 ' equals the item's filename. A movie in no saga throws on
                                 ' ParentNode and draws nothing.
-                                Title_old = XmlGroups.SelectSingleNode("//saga/movie[.=""" & XmlInfo.SelectSingleNode("//item/filename").InnerText & """]").ParentNode.SelectSingleNode("name").InnerText
+                                ItemText = XmlGroups.SelectSingleNode("//saga/movie[.=""" & XmlInfo.SelectSingleNode("//item/filename").InnerText & """]").ParentNode.SelectSingleNode("name").InnerText
                                 TextAlignment.Trimming = StringTrimming.EllipsisWord
-                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, TextBox, TextAlignment)
+                                GraphicsObject.DrawString(ItemText, FontObject, FontBrush, TextBox, TextAlignment)
                             Catch ex As Exception
                             End Try
                         Case "cast"
                             Try
                                 Dim S As String
                                 Try
-                                    S = TXMLS.Attributes.GetNamedItem("separator").Value
+                                    S = TemplateNode.Attributes.GetNamedItem("separator").Value
                                 Catch ex As Exception
                                     S = ", "
                                 End Try
                                 Dim D As String
                                 Try
-                                    D = TXMLS.Attributes.GetNamedItem("direction").Value
+                                    D = TemplateNode.Attributes.GetNamedItem("direction").Value
                                 Catch ex As Exception
                                     D = "horizontal"
                                 End Try
                                 Dim X As XmlNode
-                                Title_old = ""
+                                ItemText = ""
                                 For Each X In XmlInfo.SelectNodes("//actor")
-                                    Title_old &= X.InnerText.Trim() & S
+                                    ItemText &= X.InnerText.Trim() & S
                                 Next
                                 ' Drops the trailing separator; with no actors, Substring throws
                                 ' and the element is skipped.
-                                Title_old = Title_old.Substring(0, Title_old.LastIndexOf(S))
-                                Title_old = ChangeTextCase(Title_old, TextCase)
+                                ItemText = ItemText.Substring(0, ItemText.LastIndexOf(S))
+                                ItemText = ChangeTextCase(ItemText, TextCase)
 
                                 Dim SPC As Integer
                                 Dim MRL As Integer
                                 Dim C As Integer
 
                                 If D = "vertical" Then
-                                    SPC = TXMLS.Attributes.GetNamedItem("spacing").Value
+                                    SPC = TemplateNode.Attributes.GetNamedItem("spacing").Value
                                     MRL = Fix(ImageHeight / SPC) - 1
                                     TextSize.Width = ImageWidth
                                     TextSize.Height = SPC
                                     C = 0
                                     TextAlignment.Trimming = StringTrimming.EllipsisWord
 
-                                    For Each I As String In Split(Title_old, S)
+                                    For Each I As String In Split(ItemText, S)
                                         GraphicsObject.DrawString(I, FontObject, FontBrush, New RectangleF(ImageX, ImageY + (C * SPC), ImageWidth, FontObject.Height), TextAlignment)
                                         C += 1
                                         If C > MRL Then
@@ -761,32 +761,32 @@ Partial Public Class ProcessForm
 
                                     TextSize.Width = ImageWidth
                                     TextSize.Height = ImageHeight
-                                    GraphicsObject.MeasureString(Title_old, FontObject, TextSize, TextAlignment, CC, CL)
-                                    If CC < Title_old.Length Then
+                                    GraphicsObject.MeasureString(ItemText, FontObject, TextSize, TextAlignment, CC, CL)
+                                    If CC < ItemText.Length Then
                                         ' Same cut-back as for genres: only whole entries up to
                                         ' the last fitting separator are drawn.
-                                        CC = CC - (CC - Title_old.Substring(0, CC).LastIndexOf(S))
+                                        CC = CC - (CC - ItemText.Substring(0, CC).LastIndexOf(S))
                                     End If
-                                    GraphicsObject.DrawString(Title_old.Substring(0, CC), FontObject, FontBrush, TextBox, TextAlignment)
+                                    GraphicsObject.DrawString(ItemText.Substring(0, CC), FontObject, FontBrush, TextBox, TextAlignment)
                                 End If
                             Catch ex As Exception
                             End Try
                         Case "plot"
                             Try
-                                Title_old = ChangeTextCase(XmlInfo.SelectSingleNode("//info/plot").InnerText, TextCase)
+                                ItemText = ChangeTextCase(XmlInfo.SelectSingleNode("//info/plot").InnerText, TextCase)
                                 ' Trailing CR and LF characters are trimmed and line feeds removed
                                 ' before line breaking.
-                                Title_old = Title_old.TrimEnd(vbCrLf.ToCharArray()).Replace(vbLf, "")
+                                ItemText = ItemText.TrimEnd(vbCrLf.ToCharArray()).Replace(vbLf, "")
                                 ' Punctuation spacing is normalized in two passes. First one space
                                 ' after each mark is removed, then one is added after every mark,
                                 ' so "end.Next" and "end. Next" both become "end. Next". The last
                                 ' pass joins ". . . " back into "... ", so "wait..." becomes
                                 ' "wait... ".
-                                Title_old = Title_old.Replace(". ", ".").Replace("! ", "!").Replace("? ", "?").Replace("; ", ";").Replace(": ", ":").Replace(", ", ",")
-                                Title_old = Title_old.Replace(".", ". ").Replace("!", "! ").Replace("?", "? ").Replace(";", "; ").Replace(":", ": ").Replace(",", ", ")
-                                Title_old = Title_old.Replace(". . . ", "... ")
+                                ItemText = ItemText.Replace(". ", ".").Replace("! ", "!").Replace("? ", "?").Replace("; ", ";").Replace(": ", ":").Replace(", ", ",")
+                                ItemText = ItemText.Replace(".", ". ").Replace("!", "! ").Replace("?", "? ").Replace(";", "; ").Replace(":", ": ").Replace(",", ", ")
+                                ItemText = ItemText.Replace(". . . ", "... ")
 
-                                Dim SPC As Integer = TXMLS.Attributes.GetNamedItem("spacing").Value
+                                Dim SPC As Integer = TemplateNode.Attributes.GetNamedItem("spacing").Value
                                 Dim MRL As Integer = Fix(ImageHeight / SPC) - 1
                                 Dim CC, CL As Integer
 
@@ -796,24 +796,24 @@ Partial Public Class ProcessForm
                                 For I As Integer = 0 To MRL
                                     ' Each pass measures the remaining text, starting at CP,
                                     ' against a single line: the box width by the spacing height.
-                                    GraphicsObject.MeasureString(Title_old.Substring(CP), FontObject, TextSize, TextAlignment, CC, CL)
+                                    GraphicsObject.MeasureString(ItemText.Substring(CP), FontObject, TextSize, TextAlignment, CC, CL)
                                     If I <> MRL Then
-                                        If (CP + CC) < Title_old.Length - 1 Then
+                                        If (CP + CC) < ItemText.Length - 1 Then
                                             ' On every line but the last, CC is cut back to just
                                             ' after the last space in the fitted span, so lines
                                             ' break between words and the next line starts with a
                                             ' word. Example: if 30 characters fit and the last
                                             ' space among them is at offset 26, CC becomes 27. The
                                             ' cut is skipped once the rest of the plot fits.
-                                            CC = CC - (CC - Title_old.Substring(CP, CC).LastIndexOf(" ")) + 1
+                                            CC = CC - (CC - ItemText.Substring(CP, CC).LastIndexOf(" ")) + 1
                                         End If
-                                        GraphicsObject.DrawString(Title_old.Substring(CP, CC), FontObject, FontBrush, New RectangleF(ImageX, ImageY + (I * SPC), ImageWidth, FontObject.Height), TextAlignment)
+                                        GraphicsObject.DrawString(ItemText.Substring(CP, CC), FontObject, FontBrush, New RectangleF(ImageX, ImageY + (I * SPC), ImageWidth, FontObject.Height), TextAlignment)
                                     Else
                                         ' The last allowed line gets the whole remainder in a box
                                         ' one font height tall. EllipsisWord trimming ends any
                                         ' overflow with an ellipsis instead of another line.
                                         TextAlignment.Trimming = StringTrimming.EllipsisWord
-                                        GraphicsObject.DrawString(Title_old.Substring(CP), FontObject, FontBrush, New RectangleF(ImageX, ImageY + (I * SPC), ImageWidth, FontObject.Height), TextAlignment)
+                                        GraphicsObject.DrawString(ItemText.Substring(CP), FontObject, FontBrush, New RectangleF(ImageX, ImageY + (I * SPC), ImageWidth, FontObject.Height), TextAlignment)
                                     End If
                                     CP += CC
                                 Next
@@ -821,52 +821,52 @@ Partial Public Class ProcessForm
                             End Try
                         Case "channels"
                             Try
-                                Title_old = XmlInfo.SelectSingleNode("//mediainfo/audio/channels").InnerText
-                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, TextBox, TextAlignment)
+                                ItemText = XmlInfo.SelectSingleNode("//mediainfo/audio/channels").InnerText
+                                GraphicsObject.DrawString(ItemText, FontObject, FontBrush, TextBox, TextAlignment)
                             Catch ex As Exception
                             End Try
                         Case "resolution"
                             Try
-                                Title_old = XmlInfo.SelectSingleNode("//mediainfo/video/resolution").InnerText
+                                ItemText = XmlInfo.SelectSingleNode("//mediainfo/video/resolution").InnerText
                                 Try
                                     ' scantype="no" drops any trailing p or i, so "1080p" and
                                     ' "1080i" both become "1080".
-                                    If TXMLS.Attributes.GetNamedItem("scantype").Value = "no" Then Title_old = Title_old.TrimEnd("pi".ToCharArray)
+                                    If TemplateNode.Attributes.GetNamedItem("scantype").Value = "no" Then ItemText = ItemText.TrimEnd("pi".ToCharArray)
                                 Catch ex As Exception
                                 End Try
-                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, TextBox, TextAlignment)
+                                GraphicsObject.DrawString(ItemText, FontObject, FontBrush, TextBox, TextAlignment)
                             Catch ex As Exception
                             End Try
                         Case "aspect"
                             Try
-                                Title_old = XmlInfo.SelectSingleNode("//mediainfo/video/aspectratio").InnerText
-                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, TextBox, TextAlignment)
+                                ItemText = XmlInfo.SelectSingleNode("//mediainfo/video/aspectratio").InnerText
+                                GraphicsObject.DrawString(ItemText, FontObject, FontBrush, TextBox, TextAlignment)
                             Catch ex As Exception
                             End Try
                         Case "framerate"
                             Try
-                                Title_old = XmlInfo.SelectSingleNode("//mediainfo/video/framerate").InnerText
-                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, TextBox, TextAlignment)
+                                ItemText = XmlInfo.SelectSingleNode("//mediainfo/video/framerate").InnerText
+                                GraphicsObject.DrawString(ItemText, FontObject, FontBrush, TextBox, TextAlignment)
                             Catch ex As Exception
                             End Try
                         Case "frequency"
                             Try
-                                Title_old = XmlInfo.SelectSingleNode("//mediainfo/video/framerate").InnerText
+                                ItemText = XmlInfo.SelectSingleNode("//mediainfo/video/framerate").InnerText
                                 ' Same doubling and trimming as the frequency icon, but the result
                                 ' is drawn as text with no "hz" suffix.
-                                If XmlInfo.SelectSingleNode("//mediainfo/video/resolution").InnerText.EndsWith("i") And Title_old <= "30" And Title_old >= "25" Then
+                                If XmlInfo.SelectSingleNode("//mediainfo/video/resolution").InnerText.EndsWith("i") And ItemText <= "30" And ItemText >= "25" Then
                                     'If resolution type is interlaced and framerate between 25 and 30 then double to account for interlace
                                     Try
-                                        Title_old = String.Format("{0:n2}", CDbl(Title_old) * 2)
+                                        ItemText = String.Format("{0:n2}", CDbl(ItemText) * 2)
                                     Catch ex As Exception
-                                        Title_old = String.Format("{0:n2}", CDbl(Title_old.Replace(".", ",")) * 2)
+                                        ItemText = String.Format("{0:n2}", CDbl(ItemText.Replace(".", ",")) * 2)
                                     End Try
                                 End If
                                 Try
-                                    If Title_old.EndsWith("00") Then Title_old = Title_old.Substring(0, Len(Title_old) - 3) 'Ensure that only 2 zeroes are present at the end
+                                    If ItemText.EndsWith("00") Then ItemText = ItemText.Substring(0, Len(ItemText) - 3) 'Ensure that only 2 zeroes are present at the end
                                 Catch ex As Exception
                                 End Try
-                                GraphicsObject.DrawString(Title_old, FontObject, FontBrush, TextBox, TextAlignment)
+                                GraphicsObject.DrawString(ItemText, FontObject, FontBrush, TextBox, TextAlignment)
                             Catch ex As Exception
                             End Try
                     End Select
@@ -1017,7 +1017,7 @@ Partial Public Class ProcessForm
 
             ' Settings are key=value pairs separated by "|". The media URL points at the item's
             ' folder, and the block below may append the file to play.
-            Dim DFILS As String = "background_order=before_all|background_path=background.aai|use_icon_view=yes|icon_path=icon.aai|icon_sel_path=icon.aai|" & _
+            Dim DuneSettings As String = "background_order=before_all|background_path=background.aai|use_icon_view=yes|icon_path=icon.aai|icon_sel_path=icon.aai|" & _
             "icon_scale_factor=" & CurrentTemplate.Xml.SelectSingleNode("//template/movie/iconview/icon").Attributes.GetNamedItem("scale").Value & _
             "|icon_sel_scale_factor=1|icon_valign=center|" & _
             "paint_captions=no|paint_help_line=no|paint_path_box=no|paint_content_box_background=no|paint_scrollbar=no|paint_icon_selection_box=no|paint_icons=no|" & _
@@ -1027,12 +1027,12 @@ Partial Public Class ProcessForm
             ' URL.
             If XmlInfo.SelectSingleNode("//item/folder").InnerText = "yes" Then
                 If VideoFiles.Count > 1 Then
-                    DFILS &= "/" & "playlist.m3u"
+                    DuneSettings &= "/" & "playlist.m3u"
                 ElseIf Not VideoFiles(0).Contains("BDMV") And Not VideoFiles(0).Contains("VIDEO_TS") Then 'if video file and not VIDEO_TS/BDMV structures let Unicorn do forced mode detection
-                    DFILS &= "/" & VideoFiles(0).Substring(VideoFiles(0).LastIndexOf("\") + 1)
+                    DuneSettings &= "/" & VideoFiles(0).Substring(VideoFiles(0).LastIndexOf("\") + 1)
                 End If
             End If
-            CreateDF(IPath, DFILS)
+            CreateDF(IPath, DuneSettings)
             Try
                 ' Removes a subfolder named "-" with its contents if present; an absent folder is
                 ' ignored.
@@ -1053,21 +1053,21 @@ Partial Public Class ProcessForm
                                 ' that folder: the file name, playlist.m3u, or "../" plus the
                                 ' folder name for disc structures.
                                 CopyDirectory(IPath, XmlInfo.SelectSingleNode("//item/path").InnerText & "\" & XmlInfo.SelectSingleNode("//item/filename").InnerText, True)
-                                DFILS = "background_order=before_all|background_path=background.aai|use_icon_view=yes|icon_path=icon.aai|icon_sel_path=icon.aai|" & _
+                                DuneSettings = "background_order=before_all|background_path=background.aai|use_icon_view=yes|icon_path=icon.aai|icon_sel_path=icon.aai|" & _
                                 "icon_scale_factor=" & CurrentTemplate.Xml.SelectSingleNode("//template/movie/iconview/icon").Attributes.GetNamedItem("scale").Value & _
                                 "|icon_sel_scale_factor=1|icon_valign=center|" & _
                                 "paint_captions=no|paint_help_line=no|paint_path_box=no|paint_content_box_background=no|paint_scrollbar=no|paint_icon_selection_box=no|paint_icons=no|" & _
                                 "system_files=*|item.0.caption=Play|item.0.media_url="
                                 If XmlInfo.SelectSingleNode("//item/folder").InnerText = "yes" Then
                                     If VideoFiles.Count > 1 Then
-                                        DFILS &= "playlist.m3u"
+                                        DuneSettings &= "playlist.m3u"
                                     ElseIf Not VideoFiles(0).Contains("BDMV") And Not VideoFiles(0).Contains("VIDEO_TS") Then
-                                        DFILS &= VideoFiles(0).Substring(VideoFiles(0).LastIndexOf("\") + 1)
+                                        DuneSettings &= VideoFiles(0).Substring(VideoFiles(0).LastIndexOf("\") + 1)
                                     Else
-                                        DFILS &= "../" & XmlInfo.SelectSingleNode("//item/filename").InnerText
+                                        DuneSettings &= "../" & XmlInfo.SelectSingleNode("//item/filename").InnerText
                                     End If
                                 End If
-                                CreateDF(XmlInfo.SelectSingleNode("//item/path").InnerText & "\" & XmlInfo.SelectSingleNode("//item/filename").InnerText, DFILS)
+                                CreateDF(XmlInfo.SelectSingleNode("//item/path").InnerText & "\" & XmlInfo.SelectSingleNode("//item/filename").InnerText, DuneSettings)
                                 ' The parent folder under item/path gets the template's movie
                                 ' background in the selected format, and the other format is
                                 ' deleted.
@@ -1083,7 +1083,7 @@ Partial Public Class ProcessForm
                                 ' The parent folder settings lay out an icon grid from the
                                 ' template's iconview area, rows and columns, with a selection box
                                 ' the size of one icon.
-                                DFILS = "background_order=before_all|background_path=background.aai|use_icon_view=yes|icon_path=icon.aai|icon_valign=center|" & _
+                                DuneSettings = "background_order=before_all|background_path=background.aai|use_icon_view=yes|icon_path=icon.aai|icon_valign=center|" & _
                                 "num_cols=" & CurrentTemplate.Xml.SelectSingleNode("//template/movie/iconview/area/columns").InnerText & _
                                 "|num_rows=" & CurrentTemplate.Xml.SelectSingleNode("//template/movie/iconview/area/rows").InnerText & _
                                 "|content_box_x=" & CurrentTemplate.Xml.SelectSingleNode("//template/movie/iconview/area").Attributes.GetNamedItem("x").Value & _
@@ -1097,7 +1097,7 @@ Partial Public Class ProcessForm
                                 "|paint_captions=no|paint_help_line=no|paint_path_box=no|paint_content_box_background=no|" & _
                                 "system_files=*.aai,*.jpg"
 
-                                CreateDF(XmlInfo.SelectSingleNode("//item/path").InnerText, DFILS)
+                                CreateDF(XmlInfo.SelectSingleNode("//item/path").InnerText, DuneSettings)
                             Catch ex As Exception
                             End Try
                         End If

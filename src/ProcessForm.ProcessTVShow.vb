@@ -17,37 +17,37 @@ Partial Public Class ProcessForm
 
 #Region "@ PROCESS TV SHOWS"
 
-        Dim TitleSize As SizeF
+        Dim LayoutSize As SizeF
         Dim ImageIcon, ImageBannerOuter, ImageBanner, ImageEpisodeInner, ImageEpisodeOuter, ImageEpisode As Bitmap
         Dim BorderSize, InnerWidth, InnerHeight, TextLength, TextHeight, TextStart As Integer
         Dim MyConverter As New ColorConverter
-        Dim TempString, NewFile, VSDString, TextDirection, TextCase, TitleSeparator As String
-        Dim grxIconInner, grxEpisodeIcon, grxEpisodeSmallIcon, grxEpisodeInfo, grxEpisodeBackImage As Graphics
+        Dim TempString, ItemPath, DuneSettings, TextDirection, TextCase, TitleSeparator As String
+        Dim grxIconInner, grxEpisodeIcon, grxBanner, grxEpisodeInfo, grxEpisodeBackImage As Graphics
         Dim Counter, MaxLines As Integer
-        Dim myImage As String
+        Dim ImagePath As String
         Dim ImageStream As FileStream
         Dim X, Y As Integer
         Dim FontStyle As FontStyle
         Dim LanguageArray() As String
-        Dim MaxLanguageCount, ImageWidth, ImageHeight, ImageDecal, LanguageX2, LanguageY2 As Integer
-        Dim SeasonIconNode, BackgroundImageNode As XmlNode
+        Dim MaxLanguageCount, ImageWidth, ImageHeight, ImageSpacing, LanguageX, LanguageY As Integer
+        Dim SeasonIconNode, LanguagesNode As XmlNode
         Dim Line As String
-        Dim SeasonIconLineHeight As Integer
+        Dim LabelOffset As Integer
         Dim LanguageDirection As String
         Dim TextOffset As Integer
-        Dim MediaFile As String
+        Dim DunePath As String
 
         Dim TVShowDirectory As String
         Dim InterfaceDirectory As String
 
         Dim myBrush As SolidBrush
-        Dim TempFontCollection As Font
+        Dim TextFont As Font
         Dim StringFormat As StringFormat
         Dim MyRec As Rectangle
 
         Dim ForegroundColor As New Color
 
-        Dim LanguagesLabel2 As String
+        Dim ShownLanguages As String
         Dim Runtime As TimeSpan
 
         Dim EpisodesNode As XmlNode
@@ -139,15 +139,15 @@ Partial Public Class ProcessForm
                 TempWidth = InnerWidth : TempHeight = InnerHeight
 
                 ImageBanner = New Bitmap(InnerWidth, InnerHeight)
-                grxEpisodeSmallIcon = Graphics.FromImage(ImageBanner)
-                grxEpisodeSmallIcon.InterpolationMode = InterpolationMode.HighQualityBicubic
-                grxEpisodeSmallIcon.CompositingQuality = CompositingQuality.Default
+                grxBanner = Graphics.FromImage(ImageBanner)
+                grxBanner.InterpolationMode = InterpolationMode.HighQualityBicubic
+                grxBanner.CompositingQuality = CompositingQuality.Default
 
                 Try
                     ' If banner.jpg cannot be opened, ImageBanner stays a blank transparent
                     ' bitmap.
                     ImageStream = New FileStream(TVShowDirectory & "\banner.jpg", FileMode.Open)
-                    grxEpisodeSmallIcon.DrawImage(System.Drawing.Image.FromStream(ImageStream), 0, 0, InnerWidth, InnerHeight)
+                    grxBanner.DrawImage(System.Drawing.Image.FromStream(ImageStream), 0, 0, InnerWidth, InnerHeight)
                     ImageStream.Close()
                 Catch ex As Exception
                 End Try
@@ -207,15 +207,15 @@ Partial Public Class ProcessForm
                 TempWidth = InnerWidth : TempHeight = InnerHeight
 
                 ImageBanner = New Bitmap(InnerWidth, InnerHeight)
-                grxEpisodeSmallIcon = Graphics.FromImage(ImageBanner)
-                grxEpisodeSmallIcon.InterpolationMode = InterpolationMode.HighQualityBicubic
-                grxEpisodeSmallIcon.CompositingQuality = CompositingQuality.Default
+                grxBanner = Graphics.FromImage(ImageBanner)
+                grxBanner.InterpolationMode = InterpolationMode.HighQualityBicubic
+                grxBanner.CompositingQuality = CompositingQuality.Default
 
                 Try
                     ' If poster.jpg cannot be opened, ImageBanner stays a blank transparent
                     ' bitmap.
                     ImageStream = New FileStream(TVShowDirectory & "\poster.jpg", FileMode.Open)
-                    grxEpisodeSmallIcon.DrawImage(System.Drawing.Image.FromStream(ImageStream), 0, 0, InnerWidth, InnerHeight)
+                    grxBanner.DrawImage(System.Drawing.Image.FromStream(ImageStream), 0, 0, InnerWidth, InnerHeight)
                     ImageStream.Close()
                 Catch ex As Exception
                 End Try
@@ -300,10 +300,10 @@ Partial Public Class ProcessForm
                                 ' The rating is rounded to a whole number to pick "<n>.png" from
                                 ' the template folder. Math.Round rounds halves to even, so 6.5
                                 ' gives "6.png" and 7.5 gives "8.png".
-                                myImage = CurrentTemplate.Path & "\" & Math.Round(Val(XmlInfo.SelectSingleNode _
+                                ImagePath = CurrentTemplate.Path & "\" & Math.Round(Val(XmlInfo.SelectSingleNode _
                                            ("//info/rating").InnerText.Replace _
                                            (",", ".")), 0) & ".png"
-                                grxEpisodeBackImage.DrawImage(Image.FromFile(NativePath(myImage)), X, Y, InnerWidth, InnerHeight)
+                                grxEpisodeBackImage.DrawImage(Image.FromFile(NativePath(ImagePath)), X, Y, InnerWidth, InnerHeight)
                             Catch ex As Exception
                             End Try
                         Case "static"
@@ -319,7 +319,7 @@ Partial Public Class ProcessForm
             For Each TempNode As XmlNode In CurrentTemplate.Xml.SelectNodes("//template/tv/synopsis/common/text")
                 Try
                     StringFormat = New StringFormat
-                    TitleSize = Nothing
+                    LayoutSize = Nothing
 
                     X = TempNode.Attributes.GetNamedItem("x").Value
                     Y = TempNode.Attributes.GetNamedItem("y").Value
@@ -329,7 +329,7 @@ Partial Public Class ProcessForm
                     TextCase = GetTextCase(TempNode)
                     StringFormat = GetTextAlignment(TempNode)
 
-                    TempFontCollection = New Font(GetFontFamily(TempNode.Attributes.GetNamedItem("font").Value), CInt(TempNode.Attributes.GetNamedItem("size").Value), FontStyle)
+                    TextFont = New Font(GetFontFamily(TempNode.Attributes.GetNamedItem("font").Value), CInt(TempNode.Attributes.GetNamedItem("size").Value), FontStyle)
                     ' Falls back to ForegroundColor when the conversion returns Nothing.
                     myBrush = New SolidBrush(If(MyConverter.ConvertFromString(TempNode.Attributes.GetNamedItem("color").Value), ForegroundColor))
                     MyRec = New Rectangle(X, Y, InnerWidth, InnerHeight)
@@ -344,14 +344,14 @@ Partial Public Class ProcessForm
                                 ' language.
                                 If GetString("0") = LCase(TempNode.Attributes.GetNamedItem("language").Value) Then
                                     TempString = ChangeTextCase(TempNode.InnerText, TextCase)
-                                    grxEpisodeBackImage.DrawString(TempString, TempFontCollection, myBrush, MyRec, StringFormat)
+                                    grxEpisodeBackImage.DrawString(TempString, TextFont, myBrush, MyRec, StringFormat)
                                 End If
                             Catch
                             End Try
                         Case "title"
                             Try
                                 TempString = ChangeTextCase(XmlInfo.SelectSingleNode("//info/title").InnerText, TextCase)
-                                grxEpisodeBackImage.DrawString(TempString, TempFontCollection, myBrush, MyRec, StringFormat)
+                                grxEpisodeBackImage.DrawString(TempString, TextFont, myBrush, MyRec, StringFormat)
                             Catch
                             End Try
 
@@ -388,22 +388,22 @@ Partial Public Class ProcessForm
                                     ' spacing 30 give 3 lines. A spacing of 0 throws and the block
                                     ' is skipped.
                                     MaxLines = Fix(InnerHeight / TextOffset) - 1
-                                    TitleSize.Width = InnerWidth
-                                    TitleSize.Height = TextOffset
+                                    LayoutSize.Width = InnerWidth
+                                    LayoutSize.Height = TextOffset
 
                                     Counter = 0 : StringFormat.Trimming = StringTrimming.EllipsisWord
                                     For Each Line In Split(TempString, TitleSeparator)
                                         ' Each line box is one font height tall at a step of the
                                         ' given spacing, so a spacing smaller than the font height
                                         ' makes lines overlap.
-                                        grxEpisodeBackImage.DrawString(Line, TempFontCollection, myBrush, New Rectangle(X, Y + (Counter * TextOffset), InnerWidth, TempFontCollection.Height), StringFormat)
+                                        grxEpisodeBackImage.DrawString(Line, TextFont, myBrush, New Rectangle(X, Y + (Counter * TextOffset), InnerWidth, TextFont.Height), StringFormat)
                                         Counter += 1
                                         If Counter > MaxLines Then Exit For
                                     Next
                                 Else
 
-                                    TitleSize.Width = InnerWidth : TitleSize.Height = InnerHeight
-                                    grxEpisodeBackImage.MeasureString(TempString, TempFontCollection, TitleSize, StringFormat, TextLength, TextHeight)
+                                    LayoutSize.Width = InnerWidth : LayoutSize.Height = InnerHeight
+                                    grxEpisodeBackImage.MeasureString(TempString, TextFont, LayoutSize, StringFormat, TextLength, TextHeight)
                                     ' charactersFitted counts how many characters fit. When the
                                     ' list is cut short, the cut moves back to the start of the
                                     ' last separator so no item is drawn half. Example: in "Drama
@@ -412,7 +412,7 @@ Partial Public Class ProcessForm
                                     ' separator inside the fitted part the index is -1, Substring
                                     ' throws, and nothing is drawn.
                                     If TextLength < TempString.Length Then TextLength = TextLength - (TextLength - TempString.Substring(0, TextLength).LastIndexOf(TitleSeparator))
-                                    grxEpisodeBackImage.DrawString(TempString.Substring(0, TextLength), TempFontCollection, myBrush, MyRec, StringFormat)
+                                    grxEpisodeBackImage.DrawString(TempString.Substring(0, TextLength), TextFont, myBrush, MyRec, StringFormat)
                                 End If
                             Catch
                             End Try
@@ -423,7 +423,7 @@ Partial Public Class ProcessForm
                                 ' Only the first four characters are kept. A value shorter than
                                 ' four characters throws, and nothing is drawn.
                                 TempString = XmlInfo.SelectSingleNode("//info/year").InnerText.Substring(0, 4)
-                                grxEpisodeBackImage.DrawString(TempString, TempFontCollection, myBrush, MyRec, StringFormat)
+                                grxEpisodeBackImage.DrawString(TempString, TextFont, myBrush, MyRec, StringFormat)
                             Catch
                             End Try
 
@@ -431,7 +431,7 @@ Partial Public Class ProcessForm
 
                             Try
                                 TempString = XmlInfo.SelectSingleNode("//info/rating").InnerText
-                                grxEpisodeBackImage.DrawString(TempString, TempFontCollection, myBrush, MyRec, StringFormat)
+                                grxEpisodeBackImage.DrawString(TempString, TextFont, myBrush, MyRec, StringFormat)
                             Catch
 
                             End Try
@@ -440,7 +440,7 @@ Partial Public Class ProcessForm
 
                             Try
                                 TempString = ChangeTextCase(XmlInfo.SelectSingleNode("//info/network").InnerText, TextCase)
-                                grxEpisodeBackImage.DrawString(TempString, TempFontCollection, myBrush, MyRec, StringFormat)
+                                grxEpisodeBackImage.DrawString(TempString, TextFont, myBrush, MyRec, StringFormat)
                             Catch
                             End Try
 
@@ -473,22 +473,22 @@ Partial Public Class ProcessForm
                                     TextOffset = TempNode.Attributes.GetNamedItem("spacing").Value
 
                                     MaxLines = Fix(InnerHeight / TextOffset) - 1
-                                    TitleSize.Width = InnerWidth
-                                    TitleSize.Height = TextOffset
+                                    LayoutSize.Width = InnerWidth
+                                    LayoutSize.Height = TextOffset
 
                                     Counter = 0 : StringFormat.Trimming = StringTrimming.EllipsisWord
                                     For Each Line In Split(TempString, TitleSeparator)
-                                        grxEpisodeBackImage.DrawString(Line, TempFontCollection, myBrush, New Rectangle(X, Y + (Counter * TextOffset), InnerWidth, TempFontCollection.Height), StringFormat)
+                                        grxEpisodeBackImage.DrawString(Line, TextFont, myBrush, New Rectangle(X, Y + (Counter * TextOffset), InnerWidth, TextFont.Height), StringFormat)
                                         Counter += 1
                                         If Counter > MaxLines Then Exit For
                                     Next
                                 Else
 
-                                    TitleSize.Width = InnerWidth : TitleSize.Height = InnerHeight
-                                    grxEpisodeBackImage.MeasureString(TempString, TempFontCollection, TitleSize, StringFormat, TextLength, TextHeight)
+                                    LayoutSize.Width = InnerWidth : LayoutSize.Height = InnerHeight
+                                    grxEpisodeBackImage.MeasureString(TempString, TextFont, LayoutSize, StringFormat, TextLength, TextHeight)
                                     ' Cuts back to the last whole name, in the same way as genres.
                                     If TextLength < TempString.Length Then TextLength = TextLength - (TextLength - TempString.Substring(0, TextLength).LastIndexOf(TitleSeparator))
-                                    grxEpisodeBackImage.DrawString(TempString.Substring(0, TextLength), TempFontCollection, myBrush, MyRec, StringFormat)
+                                    grxEpisodeBackImage.DrawString(TempString.Substring(0, TextLength), TextFont, myBrush, MyRec, StringFormat)
                                 End If
                             Catch
                             End Try
@@ -526,7 +526,7 @@ Partial Public Class ProcessForm
                 Try
 
                     StringFormat = New StringFormat
-                    TitleSize = Nothing
+                    LayoutSize = Nothing
 
                     X = TempNode.Attributes.GetNamedItem("x").Value
                     Y = TempNode.Attributes.GetNamedItem("y").Value
@@ -536,7 +536,7 @@ Partial Public Class ProcessForm
                     TextCase = GetTextCase(TempNode)
                     StringFormat = GetTextAlignment(TempNode)
 
-                    TempFontCollection = New Font(GetFontFamily(TempNode.Attributes.GetNamedItem("font").Value), CInt(TempNode.Attributes.GetNamedItem("size").Value), FontStyle)
+                    TextFont = New Font(GetFontFamily(TempNode.Attributes.GetNamedItem("font").Value), CInt(TempNode.Attributes.GetNamedItem("size").Value), FontStyle)
                     myBrush = New SolidBrush(If(MyConverter.ConvertFromString(TempNode.Attributes.GetNamedItem("color").Value), ForegroundColor))
                     MyRec = New Rectangle(X, Y, InnerWidth, InnerHeight)
 
@@ -547,7 +547,7 @@ Partial Public Class ProcessForm
                             Try
                                 If GetString("0") = LCase(TempNode.Attributes.GetNamedItem("language").Value) Then
                                     TempString = ChangeTextCase(TempNode.InnerText, TextCase)
-                                    grxEpisodeInfo.DrawString(TempString, TempFontCollection, myBrush, MyRec, StringFormat)
+                                    grxEpisodeInfo.DrawString(TempString, TextFont, myBrush, MyRec, StringFormat)
                                 End If
                             Catch
                             End Try
@@ -580,12 +580,12 @@ Partial Public Class ProcessForm
                                 TextOffset = TempNode.Attributes.GetNamedItem("spacing").Value
 
                                 MaxLines = Fix(InnerHeight / TextOffset) - 1
-                                TitleSize.Width = InnerWidth
-                                TitleSize.Height = TextOffset
+                                LayoutSize.Width = InnerWidth
+                                LayoutSize.Height = TextOffset
 
                                 TextStart = 0 : Counter = 0
                                 Do Until Counter > MaxLines
-                                    grxEpisodeInfo.MeasureString(TempString.Substring(TextStart).Trim, TempFontCollection, TitleSize, StringFormat, TextLength, TextHeight)
+                                    grxEpisodeInfo.MeasureString(TempString.Substring(TextStart).Trim, TextFont, LayoutSize, StringFormat, TextLength, TextHeight)
                                     If Counter <> MaxLines Then
                                         If TextStart + TextLength < TempString.Length - 1 Then
                                             ' Moves the line end back to just past the last space,
@@ -597,13 +597,13 @@ Partial Public Class ProcessForm
                                             ' measured.
                                             TextLength = TextLength - (TextLength - TempString.Substring(TextStart, TextLength).LastIndexOf(" ")) + 1
                                         End If
-                                        grxEpisodeInfo.DrawString(TempString.Substring(TextStart, TextLength).Trim, TempFontCollection, myBrush, New Rectangle(X, Y + (Counter * TextOffset), InnerWidth, TempFontCollection.Height), StringFormat)
+                                        grxEpisodeInfo.DrawString(TempString.Substring(TextStart, TextLength).Trim, TextFont, myBrush, New Rectangle(X, Y + (Counter * TextOffset), InnerWidth, TextFont.Height), StringFormat)
                                     Else
                                         ' Only the last allowed line gets all the remaining text,
                                         ' with word ellipsis trimming. The text is cut where it
                                         ' overflows rather than wrapped again.
                                         StringFormat.Trimming = StringTrimming.EllipsisWord
-                                        grxEpisodeInfo.DrawString(TempString.Substring(TextStart).Trim, TempFontCollection, myBrush, New Rectangle(X, Y + (Counter * TextOffset), InnerWidth, TempFontCollection.Height), StringFormat)
+                                        grxEpisodeInfo.DrawString(TempString.Substring(TextStart).Trim, TextFont, myBrush, New Rectangle(X, Y + (Counter * TextOffset), InnerWidth, TextFont.Height), StringFormat)
                                     End If
                                     Counter += 1
                                     TextStart += TextLength
@@ -672,7 +672,7 @@ Partial Public Class ProcessForm
                 Try
 
                     StringFormat = New StringFormat
-                    TitleSize = Nothing
+                    LayoutSize = Nothing
 
                     X = TempNode.Attributes.GetNamedItem("x").Value
                     Y = TempNode.Attributes.GetNamedItem("y").Value
@@ -682,7 +682,7 @@ Partial Public Class ProcessForm
                     TextCase = GetTextCase(TempNode)
                     StringFormat = GetTextAlignment(TempNode)
 
-                    TempFontCollection = New Font(GetFontFamily(TempNode.Attributes.GetNamedItem("font").Value), CInt(TempNode.Attributes.GetNamedItem("size").Value), FontStyle)
+                    TextFont = New Font(GetFontFamily(TempNode.Attributes.GetNamedItem("font").Value), CInt(TempNode.Attributes.GetNamedItem("size").Value), FontStyle)
                     myBrush = New SolidBrush(If(MyConverter.ConvertFromString(TempNode.Attributes.GetNamedItem("color").Value), ForegroundColor))
                     MyRec = New Rectangle(X, Y, InnerWidth, InnerHeight)
 
@@ -693,7 +693,7 @@ Partial Public Class ProcessForm
                             Try
                                 If GetString("0") = LCase(TempNode.Attributes.GetNamedItem("language").Value) Then
                                     TempString = ChangeTextCase(TempNode.InnerText, TextCase)
-                                    grxEpisodeInfo.DrawString(TempString, TempFontCollection, myBrush, MyRec, StringFormat)
+                                    grxEpisodeInfo.DrawString(TempString, TextFont, myBrush, MyRec, StringFormat)
                                 End If
                             Catch
                             End Try
@@ -711,11 +711,11 @@ Partial Public Class ProcessForm
                 File.Delete(InterfaceDirectory & "\background2.aai")
             End If
 
-            MediaFile = XmlInfo.SelectSingleNode("//item/dunepath").InnerText
+            DunePath = XmlInfo.SelectSingleNode("//item/dunepath").InnerText
 
             '; Create .directory
             '; Create Page Tv Show
-            VSDString = "background_order=before_all|background_path=background.aai" & _
+            DuneSettings = "background_order=before_all|background_path=background.aai" & _
                         "|use_icon_view=yes" & _
                         "|icon_path=icon.aai" & _
                         "|icon_sel_path=icon.aai" & _
@@ -741,7 +741,7 @@ Partial Public Class ProcessForm
                         "|paint_captions=no" & _
                         "|paint_help_line=no|paint_path_box=no|paint_content_box_background=no|paint_scrollbar=no" & _
                         "|system_files=*.aai,*.jpg"
-            CreateDF(InterfaceDirectory, VSDString)
+            CreateDF(InterfaceDirectory, DuneSettings)
 
             For Each EpisodesNode In XmlInfo.GetElementsByTagName("episode")
                 Try
@@ -768,16 +768,16 @@ Partial Public Class ProcessForm
 
                             SeasonIconNode = CurrentTemplate.Xml.SelectSingleNode("//template/tv/synopsis/season/seasonicon/text")
 
-                            TempFontCollection = New Font(GetFontFamily(SeasonIconNode.Attributes.GetNamedItem("font").Value), CInt(SeasonIconNode.Attributes.GetNamedItem("size").Value))
+                            TextFont = New Font(GetFontFamily(SeasonIconNode.Attributes.GetNamedItem("font").Value), CInt(SeasonIconNode.Attributes.GetNamedItem("size").Value))
                             myBrush = New SolidBrush(If(MyConverter.ConvertFromString(SeasonIconNode.Attributes.GetNamedItem("color").Value), ForegroundColor))
-                            SeasonIconLineHeight = CInt(SeasonIconNode.Attributes.GetNamedItem("offset").Value)
+                            LabelOffset = CInt(SeasonIconNode.Attributes.GetNamedItem("offset").Value)
 
                             StringFormat.Alignment = StringAlignment.Center : StringFormat.LineAlignment = StringAlignment.Center
-                            MyRec = New Rectangle(0, SeasonIconLineHeight, InnerWidth, InnerHeight)
+                            MyRec = New Rectangle(0, LabelOffset, InnerWidth, InnerHeight)
                             Try
-                                myImage = CurrentTemplate.Path & "\" & CurrentTemplate.Xml.SelectSingleNode("//template/tv/synopsis/season/seasonicon/icon").InnerText
-                                grxEpisodeBackImage.DrawImage(Image.FromFile(NativePath(myImage)), 0, 0, InnerWidth, InnerHeight)
-                                grxEpisodeBackImage.DrawString(EpisodesNode.Attributes.GetNamedItem("season").Value, TempFontCollection, myBrush, MyRec, StringFormat)
+                                ImagePath = CurrentTemplate.Path & "\" & CurrentTemplate.Xml.SelectSingleNode("//template/tv/synopsis/season/seasonicon/icon").InnerText
+                                grxEpisodeBackImage.DrawImage(Image.FromFile(NativePath(ImagePath)), 0, 0, InnerWidth, InnerHeight)
+                                grxEpisodeBackImage.DrawString(EpisodesNode.Attributes.GetNamedItem("season").Value, TextFont, myBrush, MyRec, StringFormat)
                             Catch
                             End Try
                             ' The season icon is rewritten once for every episode of that season;
@@ -788,7 +788,7 @@ Partial Public Class ProcessForm
                         ' The season folder's page uses the episode-level background one folder
                         ' up, and a 1×1 grid, so the single selected episode icon fills the
                         ' content area.
-                        VSDString = "background_order=before_all|background_path=../background2.aai" & _
+                        DuneSettings = "background_order=before_all|background_path=../background2.aai" & _
                                     "|use_icon_view=yes" & _
                                     "|icon_path=icon.aai" & _
                                     "|icon_sel_path=icon.aai" & _
@@ -804,7 +804,7 @@ Partial Public Class ProcessForm
                                     "|paint_captions=no" & _
                                     "|paint_help_line=no|paint_path_box=no|paint_content_box_background=no|paint_scrollbar=no|paint_icon_selection_box=no" & _
                                     "|system_files=*.aai,*.jpg"
-                        CreateDF(InterfaceDirectory & "\" & EpisodesNode.Attributes.GetNamedItem("key").Value.Substring(0, 2), VSDString)
+                        CreateDF(InterfaceDirectory & "\" & EpisodesNode.Attributes.GetNamedItem("key").Value.Substring(0, 2), DuneSettings)
 
                         SetLabelTask(GetString("108") & " (" & EpisodesNode.Attributes.GetNamedItem("season").Value & "x" & EpisodesNode.Attributes.GetNamedItem("episode").Value & ")")
 
@@ -863,41 +863,41 @@ Partial Public Class ProcessForm
                                         End Try
                                     Case "vcodec"
                                         Try
-                                            myImage = CurrentTemplate.Path & "\" & EpisodesNode.SelectSingleNode("mediainfo/video/codec").InnerText & ".png"
-                                            grxEpisodeIcon.DrawImage(Image.FromFile(NativePath(myImage)), X, Y, InnerWidth, InnerHeight)
+                                            ImagePath = CurrentTemplate.Path & "\" & EpisodesNode.SelectSingleNode("mediainfo/video/codec").InnerText & ".png"
+                                            grxEpisodeIcon.DrawImage(Image.FromFile(NativePath(ImagePath)), X, Y, InnerWidth, InnerHeight)
                                         Catch
                                         End Try
                                     Case "acodec"
                                         Try
-                                            myImage = CurrentTemplate.Path & "\" & EpisodesNode.SelectSingleNode("mediainfo/audio/codec").InnerText & ".png"
-                                            grxEpisodeIcon.DrawImage(Image.FromFile(NativePath(myImage)), X, Y, InnerWidth, InnerHeight)
+                                            ImagePath = CurrentTemplate.Path & "\" & EpisodesNode.SelectSingleNode("mediainfo/audio/codec").InnerText & ".png"
+                                            grxEpisodeIcon.DrawImage(Image.FromFile(NativePath(ImagePath)), X, Y, InnerWidth, InnerHeight)
                                         Catch
                                         End Try
                                     Case "format"
                                         Try
-                                            myImage = CurrentTemplate.Path & "\" & EpisodesNode.SelectSingleNode("mediainfo/format").InnerText & ".png"
-                                            grxEpisodeIcon.DrawImage(Image.FromFile(NativePath(myImage)), X, Y, InnerWidth, InnerHeight)
+                                            ImagePath = CurrentTemplate.Path & "\" & EpisodesNode.SelectSingleNode("mediainfo/format").InnerText & ".png"
+                                            grxEpisodeIcon.DrawImage(Image.FromFile(NativePath(ImagePath)), X, Y, InnerWidth, InnerHeight)
                                         Catch
                                         End Try
                                     Case "rating"
                                         Try
-                                            myImage = CurrentTemplate.Path & "\" & Math.Round(Val(EpisodesNode.SelectSingleNode _
+                                            ImagePath = CurrentTemplate.Path & "\" & Math.Round(Val(EpisodesNode.SelectSingleNode _
                                                         ("rating").InnerText.Replace _
                                                         (",", ".")), 0) & ".png"
 
-                                            grxEpisodeIcon.DrawImage(Image.FromFile(NativePath(myImage)), X, Y, InnerWidth, InnerHeight)
+                                            grxEpisodeIcon.DrawImage(Image.FromFile(NativePath(ImagePath)), X, Y, InnerWidth, InnerHeight)
                                         Catch
                                         End Try
                                     Case "channels"
                                         Try
-                                            myImage = CurrentTemplate.Path & "\" & EpisodesNode.SelectSingleNode("mediainfo/audio/channels").InnerText & ".png"
-                                            grxEpisodeIcon.DrawImage(Image.FromFile(NativePath(myImage)), X, Y, InnerWidth, InnerHeight)
+                                            ImagePath = CurrentTemplate.Path & "\" & EpisodesNode.SelectSingleNode("mediainfo/audio/channels").InnerText & ".png"
+                                            grxEpisodeIcon.DrawImage(Image.FromFile(NativePath(ImagePath)), X, Y, InnerWidth, InnerHeight)
                                         Catch
                                         End Try
                                     Case "resolution"
                                         Try
-                                            myImage = CurrentTemplate.Path & "\" & EpisodesNode.SelectSingleNode("mediainfo/video/resolution").InnerText & ".png"
-                                            grxEpisodeIcon.DrawImage(Image.FromFile(NativePath(myImage)), X, Y, InnerWidth, InnerHeight)
+                                            ImagePath = CurrentTemplate.Path & "\" & EpisodesNode.SelectSingleNode("mediainfo/video/resolution").InnerText & ".png"
+                                            grxEpisodeIcon.DrawImage(Image.FromFile(NativePath(ImagePath)), X, Y, InnerWidth, InnerHeight)
                                         Catch
                                         End Try
                                     Case "aspect"
@@ -906,14 +906,14 @@ Partial Public Class ProcessForm
                                             ' "16_9.png", and "2.35:1" becomes "2.35_1", then
                                             ' "2.35.png".
                                             TempString = EpisodesNode.SelectSingleNode("mediainfo/video/aspectratio").InnerText.Replace(":", "_").Replace("_1", "")
-                                            myImage = CurrentTemplate.Path & "\" & TempString & ".png"
-                                            grxEpisodeIcon.DrawImage(Image.FromFile(NativePath(myImage)), X, Y, InnerWidth, InnerHeight)
+                                            ImagePath = CurrentTemplate.Path & "\" & TempString & ".png"
+                                            grxEpisodeIcon.DrawImage(Image.FromFile(NativePath(ImagePath)), X, Y, InnerWidth, InnerHeight)
                                         Catch
                                         End Try
                                     Case "framerate"
                                         Try
-                                            myImage = CurrentTemplate.Path & "\" & EpisodesNode.SelectSingleNode("mediainfo/video/framerate").InnerText & ".png"
-                                            grxEpisodeIcon.DrawImage(Image.FromFile(NativePath(myImage)), X, Y, InnerWidth, InnerHeight)
+                                            ImagePath = CurrentTemplate.Path & "\" & EpisodesNode.SelectSingleNode("mediainfo/video/framerate").InnerText & ".png"
+                                            grxEpisodeIcon.DrawImage(Image.FromFile(NativePath(ImagePath)), X, Y, InnerWidth, InnerHeight)
                                         Catch
                                         End Try
                                     Case "frequency"
@@ -942,8 +942,8 @@ Partial Public Class ProcessForm
                                                 End If
                                             Catch ex As Exception
                                             End Try
-                                            myImage = CurrentTemplate.Path & "\" & TempString & "hz.png"
-                                            grxEpisodeIcon.DrawImage(Image.FromFile(NativePath(myImage)), X, Y, InnerWidth, InnerHeight)
+                                            ImagePath = CurrentTemplate.Path & "\" & TempString & "hz.png"
+                                            grxEpisodeIcon.DrawImage(Image.FromFile(NativePath(ImagePath)), X, Y, InnerWidth, InnerHeight)
                                         Catch
                                         End Try
                                 End Select
@@ -954,7 +954,7 @@ Partial Public Class ProcessForm
                         For Each TempNode As XmlNode In CurrentTemplate.Xml.SelectNodes("//template/tv/synopsis/episode/episodeicon/text")
                             Try
                                 StringFormat = New StringFormat
-                                TitleSize = Nothing
+                                LayoutSize = Nothing
 
                                 X = TempNode.Attributes.GetNamedItem("x").Value
                                 Y = TempNode.Attributes.GetNamedItem("y").Value
@@ -964,7 +964,7 @@ Partial Public Class ProcessForm
                                 TextCase = GetTextCase(TempNode)
                                 StringFormat = GetTextAlignment(TempNode)
 
-                                TempFontCollection = New Font(GetFontFamily(TempNode.Attributes.GetNamedItem("font").Value), CInt(TempNode.Attributes.GetNamedItem("size").Value), FontStyle)
+                                TextFont = New Font(GetFontFamily(TempNode.Attributes.GetNamedItem("font").Value), CInt(TempNode.Attributes.GetNamedItem("size").Value), FontStyle)
                                 myBrush = New SolidBrush(If(MyConverter.ConvertFromString(TempNode.Attributes.GetNamedItem("color").Value), ForegroundColor))
                                 MyRec = New Rectangle(X, Y, InnerWidth, InnerHeight)
 
@@ -975,7 +975,7 @@ Partial Public Class ProcessForm
                                         Try
                                             If GetString("0") = LCase(TempNode.Attributes.GetNamedItem("language").Value) Then
                                                 TempString = ChangeTextCase(TempNode.InnerText, TextCase)
-                                                grxEpisodeIcon.DrawString(TempString, TempFontCollection, myBrush, MyRec, StringFormat)
+                                                grxEpisodeIcon.DrawString(TempString, TextFont, myBrush, MyRec, StringFormat)
                                             End If
                                         Catch
                                         End Try
@@ -986,7 +986,7 @@ Partial Public Class ProcessForm
                                         If EpisodesNode.Attributes.GetNamedItem("season").Value = 0 Then
                                             Try
                                                 TempString = ChangeTextCase(TempNode.InnerText, TextCase)
-                                                grxEpisodeIcon.DrawString(TempString, TempFontCollection, myBrush, MyRec, StringFormat)
+                                                grxEpisodeIcon.DrawString(TempString, TextFont, myBrush, MyRec, StringFormat)
                                             Catch ex As Exception
                                             End Try
                                         End If
@@ -1013,7 +1013,7 @@ Partial Public Class ProcessForm
                                                 If EpisodesNode.Attributes.GetNamedItem("season").Value <> 0 Then TempString = Val(EpisodesNode.Attributes.GetNamedItem("season").Value) & TitleSeparator & TempString
                                             End Try
 
-                                            grxEpisodeIcon.DrawString(TempString, TempFontCollection, myBrush, MyRec, StringFormat)
+                                            grxEpisodeIcon.DrawString(TempString, TextFont, myBrush, MyRec, StringFormat)
                                         Catch
                                         End Try
 
@@ -1021,7 +1021,7 @@ Partial Public Class ProcessForm
 
                                         Try
                                             TempString = EpisodesNode.SelectSingleNode("rating").InnerText
-                                            grxEpisodeIcon.DrawString(TempString, TempFontCollection, myBrush, MyRec, StringFormat)
+                                            grxEpisodeIcon.DrawString(TempString, TextFont, myBrush, MyRec, StringFormat)
                                         Catch
 
                                         End Try
@@ -1029,7 +1029,7 @@ Partial Public Class ProcessForm
                                     Case "season"
                                         Try
                                             TempString = EpisodesNode.Attributes.GetNamedItem("season").Value
-                                            grxEpisodeIcon.DrawString(TempString, TempFontCollection, myBrush, MyRec, StringFormat)
+                                            grxEpisodeIcon.DrawString(TempString, TextFont, myBrush, MyRec, StringFormat)
                                         Catch
                                         End Try
 
@@ -1052,7 +1052,7 @@ Partial Public Class ProcessForm
                                             End If
                                             If Runtime.Hours + Runtime.Minutes <> 0 Then
                                                 StringFormat.Trimming = StringTrimming.EllipsisWord
-                                                grxEpisodeIcon.DrawString(ChangeTextCase(TempString, TextCase), TempFontCollection, myBrush, MyRec, StringFormat)
+                                                grxEpisodeIcon.DrawString(ChangeTextCase(TempString, TextCase), TextFont, myBrush, MyRec, StringFormat)
                                             End If
                                         Catch
                                         End Try
@@ -1064,7 +1064,7 @@ Partial Public Class ProcessForm
                                             ' becomes "A".
                                             TempString = ChangeTextCase(EpisodesNode.SelectSingleNode("director").InnerText.Trim(CChar("|")), TextCase)
                                             If TempString.Contains("|") Then TempString = TempString.Substring(0, TempString.IndexOf("|"))
-                                            grxEpisodeIcon.DrawString(TempString, TempFontCollection, myBrush, MyRec, StringFormat)
+                                            grxEpisodeIcon.DrawString(TempString, TextFont, myBrush, MyRec, StringFormat)
                                         Catch
                                         End Try
 
@@ -1080,7 +1080,7 @@ Partial Public Class ProcessForm
                                             Else
                                                 TempString = ChangeTextCase(EpisodesNode.SelectSingleNode("aired").InnerText, TextCase)
                                             End If
-                                            grxEpisodeIcon.DrawString(TempString, TempFontCollection, myBrush, MyRec, StringFormat)
+                                            grxEpisodeIcon.DrawString(TempString, TextFont, myBrush, MyRec, StringFormat)
                                         Catch
                                         End Try
 
@@ -1108,8 +1108,8 @@ Partial Public Class ProcessForm
                                             TextOffset = TempNode.Attributes.GetNamedItem("spacing").Value
 
                                             MaxLines = Fix(InnerHeight / TextOffset) - 1
-                                            TitleSize.Width = InnerWidth
-                                            TitleSize.Height = TextOffset
+                                            LayoutSize.Width = InnerWidth
+                                            LayoutSize.Height = TextOffset
 
                                             TextStart = 0 : Counter = 0
                                             Do Until Counter > MaxLines
@@ -1117,15 +1117,15 @@ Partial Public Class ProcessForm
                                                 ' rest, cut back to a space, and on the last allowed
                                                 ' line draw all the remaining text with ellipsis
                                                 ' trimming.
-                                                grxEpisodeIcon.MeasureString(TempString.Substring(TextStart).Trim, TempFontCollection, TitleSize, StringFormat, TextLength, TextHeight)
+                                                grxEpisodeIcon.MeasureString(TempString.Substring(TextStart).Trim, TextFont, LayoutSize, StringFormat, TextLength, TextHeight)
                                                 If Counter <> MaxLines Then
                                                     If TextStart + TextLength < TempString.Length - 1 Then
                                                         TextLength = TextLength - (TextLength - TempString.Substring(TextStart, TextLength).LastIndexOf(" ")) + 1
                                                     End If
-                                                    grxEpisodeIcon.DrawString(TempString.Substring(TextStart, TextLength).Trim, TempFontCollection, myBrush, New Rectangle(X, Y + (Counter * TextOffset), InnerWidth, TempFontCollection.Height), StringFormat)
+                                                    grxEpisodeIcon.DrawString(TempString.Substring(TextStart, TextLength).Trim, TextFont, myBrush, New Rectangle(X, Y + (Counter * TextOffset), InnerWidth, TextFont.Height), StringFormat)
                                                 Else
                                                     StringFormat.Trimming = StringTrimming.EllipsisWord
-                                                    grxEpisodeIcon.DrawString(TempString.Substring(TextStart).Trim, TempFontCollection, myBrush, New Rectangle(X, Y + (Counter * TextOffset), InnerWidth, TempFontCollection.Height), StringFormat)
+                                                    grxEpisodeIcon.DrawString(TempString.Substring(TextStart).Trim, TextFont, myBrush, New Rectangle(X, Y + (Counter * TextOffset), InnerWidth, TextFont.Height), StringFormat)
                                                 End If
                                                 Counter += 1
                                                 TextStart += TextLength
@@ -1145,28 +1145,28 @@ Partial Public Class ProcessForm
                                                 End If
                                             Catch
                                             End Try
-                                            grxEpisodeIcon.DrawString(TempString, TempFontCollection, myBrush, MyRec, StringFormat)
+                                            grxEpisodeIcon.DrawString(TempString, TextFont, myBrush, MyRec, StringFormat)
                                         Catch
                                         End Try
 
                                     Case "channels"
                                         Try
                                             TempString = EpisodesNode.SelectSingleNode("mediainfo/audio/channels").InnerText
-                                            grxEpisodeIcon.DrawString(TempString, TempFontCollection, myBrush, MyRec, StringFormat)
+                                            grxEpisodeIcon.DrawString(TempString, TextFont, myBrush, MyRec, StringFormat)
                                         Catch
                                         End Try
 
                                     Case "aspect"
                                         Try
                                             TempString = EpisodesNode.SelectSingleNode("mediainfo/video/aspectratio").InnerText
-                                            grxEpisodeIcon.DrawString(TempString, TempFontCollection, myBrush, MyRec, StringFormat)
+                                            grxEpisodeIcon.DrawString(TempString, TextFont, myBrush, MyRec, StringFormat)
                                         Catch
                                         End Try
 
                                     Case "framerate"
                                         Try
                                             TempString = EpisodesNode.SelectSingleNode("mediainfo/video/framerate").InnerText
-                                            grxEpisodeIcon.DrawString(TempString, TempFontCollection, myBrush, MyRec, StringFormat)
+                                            grxEpisodeIcon.DrawString(TempString, TextFont, myBrush, MyRec, StringFormat)
                                         Catch
                                         End Try
 
@@ -1189,7 +1189,7 @@ Partial Public Class ProcessForm
                                                 End If
                                             Catch ex As Exception
                                             End Try
-                                            grxEpisodeIcon.DrawString(TempString, TempFontCollection, myBrush, MyRec, StringFormat)
+                                            grxEpisodeIcon.DrawString(TempString, TextFont, myBrush, MyRec, StringFormat)
                                         Catch
                                         End Try
 
@@ -1209,39 +1209,39 @@ Partial Public Class ProcessForm
                             ' The badge image, its size and its step come from backimage. Font,
                             ' colour and text offset come from text, and both audio and subtitle
                             ' rows share them.
-                            BackgroundImageNode = CurrentTemplate.Xml.SelectSingleNode("//template/tv/synopsis/episode/episodeicon/languages/backimage")
+                            LanguagesNode = CurrentTemplate.Xml.SelectSingleNode("//template/tv/synopsis/episode/episodeicon/languages/backimage")
 
-                            myImage = CurrentTemplate.Path & "\" & BackgroundImageNode.InnerText
-                            ImageWidth = BackgroundImageNode.Attributes.GetNamedItem("width").Value
-                            ImageHeight = BackgroundImageNode.Attributes.GetNamedItem("height").Value
-                            ImageDecal = BackgroundImageNode.Attributes.GetNamedItem("spacing").Value
+                            ImagePath = CurrentTemplate.Path & "\" & LanguagesNode.InnerText
+                            ImageWidth = LanguagesNode.Attributes.GetNamedItem("width").Value
+                            ImageHeight = LanguagesNode.Attributes.GetNamedItem("height").Value
+                            ImageSpacing = LanguagesNode.Attributes.GetNamedItem("spacing").Value
 
-                            BackgroundImageNode = CurrentTemplate.Xml.SelectSingleNode("//template/tv/synopsis/episode/episodeicon/languages/text")
-                            TempFontCollection = New Font(GetFontFamily(BackgroundImageNode.Attributes.GetNamedItem("font").Value), CInt(BackgroundImageNode.Attributes.GetNamedItem("size").Value))
-                            myBrush = New SolidBrush(If(MyConverter.ConvertFromString(BackgroundImageNode.Attributes.GetNamedItem("color").Value), ForegroundColor))
-                            SeasonIconLineHeight = CInt(BackgroundImageNode.Attributes.GetNamedItem("offset").Value)
+                            LanguagesNode = CurrentTemplate.Xml.SelectSingleNode("//template/tv/synopsis/episode/episodeicon/languages/text")
+                            TextFont = New Font(GetFontFamily(LanguagesNode.Attributes.GetNamedItem("font").Value), CInt(LanguagesNode.Attributes.GetNamedItem("size").Value))
+                            myBrush = New SolidBrush(If(MyConverter.ConvertFromString(LanguagesNode.Attributes.GetNamedItem("color").Value), ForegroundColor))
+                            LabelOffset = CInt(LanguagesNode.Attributes.GetNamedItem("offset").Value)
 
                             StringFormat.Alignment = StringAlignment.Center : StringFormat.LineAlignment = StringAlignment.Center
 
-                            BackgroundImageNode = CurrentTemplate.Xml.SelectSingleNode("//template/tv/synopsis/episode/episodeicon/languages/audio")
+                            LanguagesNode = CurrentTemplate.Xml.SelectSingleNode("//template/tv/synopsis/episode/episodeicon/languages/audio")
                             Try
-                                LanguageDirection = BackgroundImageNode.Attributes.GetNamedItem("direction").Value.ToLower
+                                LanguageDirection = LanguagesNode.Attributes.GetNamedItem("direction").Value.ToLower
                             Catch ex As Exception
                                 LanguageDirection = "horizontal"
                             End Try
 
-                            LanguageX2 = BackgroundImageNode.Attributes.GetNamedItem("x").Value
-                            LanguageY2 = BackgroundImageNode.Attributes.GetNamedItem("y").Value
+                            LanguageX = LanguagesNode.Attributes.GetNamedItem("x").Value
+                            LanguageY = LanguagesNode.Attributes.GetNamedItem("y").Value
 
                             Try
-                                MaxLanguageCount = BackgroundImageNode.Attributes.GetNamedItem("count").Value
+                                MaxLanguageCount = LanguagesNode.Attributes.GetNamedItem("count").Value
                                 ' A count of 0 or below turns this badge row off. A missing count
                                 ' attribute allows 3 badges.
                                 If MaxLanguageCount < 1 Then MaxLanguageCount = 0
                             Catch
                                 MaxLanguageCount = 3
                             End Try
-                            LanguagesLabel2 = ""
+                            ShownLanguages = ""
 
                             'Audio Languages
                             LanguageArray = EpisodesNode.SelectSingleNode("mediainfo/audio/languages").InnerText.Split(CChar("|"))
@@ -1249,23 +1249,23 @@ Partial Public Class ProcessForm
                                 If MaxLanguageCount > 0 Then
                                     Try
 
-                                        MyRec = New Rectangle(LanguageX2, LanguageY2 + SeasonIconLineHeight, ImageWidth, ImageHeight)
+                                        MyRec = New Rectangle(LanguageX, LanguageY + LabelOffset, ImageWidth, ImageHeight)
                                         ' Codes are cut to two characters before the duplicate
                                         ' check, so "eng" and "en" count as the same language.
                                         If Len(TempString) > 2 Then TempString = TempString.Substring(0, 2)
 
-                                        ' Codes already drawn are tracked in LanguagesLabel2, so a
+                                        ' Codes already drawn are tracked in ShownLanguages, so a
                                         ' repeated code gets one badge: "en|en|fr" draws "en" and
                                         ' "fr". The count is reduced only when a badge is drawn.
-                                        If Not LanguagesLabel2.Contains(TempString) Then
-                                            grxEpisodeIcon.DrawImage(Image.FromFile(NativePath(myImage)), LanguageX2, LanguageY2, ImageWidth, ImageHeight)
-                                            grxEpisodeIcon.DrawString(TempString, TempFontCollection, myBrush, MyRec, StringFormat)
+                                        If Not ShownLanguages.Contains(TempString) Then
+                                            grxEpisodeIcon.DrawImage(Image.FromFile(NativePath(ImagePath)), LanguageX, LanguageY, ImageWidth, ImageHeight)
+                                            grxEpisodeIcon.DrawString(TempString, TextFont, myBrush, MyRec, StringFormat)
                                             ' Each badge moves the next one by the backimage
                                             ' spacing, down for "vertical" and right for any other
                                             ' direction.
-                                            If LanguageDirection = "vertical" Then LanguageY2 = LanguageY2 + ImageDecal Else LanguageX2 = LanguageX2 + ImageDecal
+                                            If LanguageDirection = "vertical" Then LanguageY = LanguageY + ImageSpacing Else LanguageX = LanguageX + ImageSpacing
                                             MaxLanguageCount = MaxLanguageCount - 1
-                                            LanguagesLabel2 = LanguagesLabel2 & TempString & "-"
+                                            ShownLanguages = ShownLanguages & TempString & "-"
                                         End If
                                     Catch ex As Exception
                                     End Try
@@ -1273,37 +1273,37 @@ Partial Public Class ProcessForm
                             Next
 
                             'Subtitles Languages
-                            BackgroundImageNode = CurrentTemplate.Xml.SelectSingleNode("//template/tv/synopsis/episode/episodeicon/languages/subtitles")
+                            LanguagesNode = CurrentTemplate.Xml.SelectSingleNode("//template/tv/synopsis/episode/episodeicon/languages/subtitles")
                             Try
-                                LanguageDirection = BackgroundImageNode.Attributes.GetNamedItem("direction").Value.ToLower
+                                LanguageDirection = LanguagesNode.Attributes.GetNamedItem("direction").Value.ToLower
                             Catch ex As Exception
                                 LanguageDirection = "horizontal"
                             End Try
-                            LanguageX2 = BackgroundImageNode.Attributes.GetNamedItem("x").Value
-                            LanguageY2 = BackgroundImageNode.Attributes.GetNamedItem("y").Value
+                            LanguageX = LanguagesNode.Attributes.GetNamedItem("x").Value
+                            LanguageY = LanguagesNode.Attributes.GetNamedItem("y").Value
 
                             Try
-                                MaxLanguageCount = BackgroundImageNode.Attributes.GetNamedItem("count").Value
+                                MaxLanguageCount = LanguagesNode.Attributes.GetNamedItem("count").Value
                                 If MaxLanguageCount < 1 Then MaxLanguageCount = 0
                             Catch
                                 MaxLanguageCount = 3
                             End Try
-                            LanguagesLabel2 = ""
+                            ShownLanguages = ""
 
                             LanguageArray = EpisodesNode.SelectSingleNode("mediainfo/subtitles/languages").InnerText.Split(CChar("|"))
                             For Each TempString In LanguageArray
                                 If MaxLanguageCount > 0 Then
                                     Try
 
-                                        MyRec = New Rectangle(LanguageX2, LanguageY2 + SeasonIconLineHeight, ImageWidth, ImageHeight)
+                                        MyRec = New Rectangle(LanguageX, LanguageY + LabelOffset, ImageWidth, ImageHeight)
                                         If Len(TempString) > 2 Then TempString = TempString.Substring(0, 2)
 
-                                        If Not LanguagesLabel2.Contains(TempString) Then
-                                            grxEpisodeIcon.DrawImage(Image.FromFile(NativePath(myImage)), LanguageX2, LanguageY2, ImageWidth, ImageHeight)
-                                            grxEpisodeIcon.DrawString(TempString, TempFontCollection, myBrush, MyRec, StringFormat)
-                                            If LanguageDirection = "vertical" Then LanguageY2 = LanguageY2 + ImageDecal Else LanguageX2 = LanguageX2 + ImageDecal
+                                        If Not ShownLanguages.Contains(TempString) Then
+                                            grxEpisodeIcon.DrawImage(Image.FromFile(NativePath(ImagePath)), LanguageX, LanguageY, ImageWidth, ImageHeight)
+                                            grxEpisodeIcon.DrawString(TempString, TextFont, myBrush, MyRec, StringFormat)
+                                            If LanguageDirection = "vertical" Then LanguageY = LanguageY + ImageSpacing Else LanguageX = LanguageX + ImageSpacing
                                             MaxLanguageCount = MaxLanguageCount - 1
-                                            LanguagesLabel2 = LanguagesLabel2 & TempString & "|"
+                                            ShownLanguages = ShownLanguages & TempString & "|"
                                         End If
                                     Catch ex As Exception
                                     End Try
@@ -1319,16 +1319,16 @@ Partial Public Class ProcessForm
 
                         ' The item path is removed from each episode's file path to give the part
                         ' after dunepath.
-                        NewFile = XmlInfo.SelectSingleNode("//item/path").InnerText
+                        ItemPath = XmlInfo.SelectSingleNode("//item/path").InnerText
                         ' A drive-root path such as "D:\" is cut to "D:". Removing it from the
                         ' file path then leaves the leading backslash, which becomes the "/" that
-                        ' joins the relative path to MediaFile.
-                        If NewFile.EndsWith(":\") Then NewFile = NewFile.Replace(":\", ":")
-                        VSDString = "icon_path=icon.aai" & _
+                        ' joins the relative path to DunePath.
+                        If ItemPath.EndsWith(":\") Then ItemPath = ItemPath.Replace(":\", ":")
+                        DuneSettings = "icon_path=icon.aai" & _
                                     "|icon_valign=center" & _
                                     "|media_url=" & _
-                                    MediaFile & EpisodesNode.SelectSingleNode("file").InnerText.Replace(NewFile, "").Replace("\", "/")
-                        CreateDF(InterfaceDirectory & "\" & EpisodesNode.Attributes.GetNamedItem("key").Value.Substring(0, 2) & "\" & EpisodesNode.Attributes.GetNamedItem("key").Value, VSDString)
+                                    DunePath & EpisodesNode.SelectSingleNode("file").InnerText.Replace(ItemPath, "").Replace("\", "/")
+                        CreateDF(InterfaceDirectory & "\" & EpisodesNode.Attributes.GetNamedItem("key").Value.Substring(0, 2) & "\" & EpisodesNode.Attributes.GetNamedItem("key").Value, DuneSettings)
 
                         ' Per-episode bitmaps and graphics are released on each pass, since every
                         ' rebuilt episode allocates new ones.
@@ -1378,7 +1378,7 @@ Partial Public Class ProcessForm
                             File.Delete(XmlInfo.SelectSingleNode("//item/path").InnerText & "\background.aai")
                         End If
 
-                        VSDString = "background_order=before_all|background_path=background.aai" & _
+                        DuneSettings = "background_order=before_all|background_path=background.aai" & _
                                     "|use_icon_view=yes" & _
                                     "|icon_path=icon.aai" & _
                                     "|icon_valign=center" & _
@@ -1394,11 +1394,11 @@ Partial Public Class ProcessForm
                                     "|paint_captions=no" & _
                                     "|paint_help_line=no|paint_path_box=no|paint_content_box_background=no" & _
                                     "|system_files=*.aai,*.jpg"
-                        CreateDF(XmlInfo.SelectSingleNode("//item/path").InnerText, VSDString)
+                        CreateDF(XmlInfo.SelectSingleNode("//item/path").InnerText, DuneSettings)
 
                         ' The show folder's entry shows the copied icon and opens "_interface"
                         ' when selected.
-                        VSDString = "icon_path=_interface/icon.aai" & _
+                        DuneSettings = "icon_path=_interface/icon.aai" & _
                                     "|icon_sel_path=_interface/icon.aai" & _
                                     "|icon_valign=center" & _
                                     "|icon_scale_factor=" & _
@@ -1406,7 +1406,7 @@ Partial Public Class ProcessForm
                                     "|icon_sel_scale_factor=1" & _
                                     "|media_action=browse" & _
                                     "|media_url=_interface"
-                        CreateDF(XmlInfo.SelectSingleNode("//item/path").InnerText & "\" & XmlInfo.SelectSingleNode("//item/filename").InnerText, VSDString)
+                        CreateDF(XmlInfo.SelectSingleNode("//item/path").InnerText & "\" & XmlInfo.SelectSingleNode("//item/filename").InnerText, DuneSettings)
 
                         ' Create Episode 
                         For Each EpisodesNode In XmlInfo.GetElementsByTagName("episode")
@@ -1414,10 +1414,10 @@ Partial Public Class ProcessForm
                             ' the season folder, then the key folder), so the URL climbs
                             ' "../../.." back to it. Example: file "<path>\<filename>\S01\E01.mkv"
                             ' becomes "../../../S01/E01.mkv".
-                            VSDString = "icon_path=icon.aai" & _
+                            DuneSettings = "icon_path=icon.aai" & _
                                         "|icon_valign=center" & _
                                         "|media_url=../../.." & EpisodesNode.SelectSingleNode("file").InnerText.Replace(XmlInfo.SelectSingleNode("//item/path").InnerText & "\" & XmlInfo.SelectSingleNode("//item/filename").InnerText, "").Replace("\", "/")
-                            CreateDF(XmlInfo.SelectSingleNode("//item/path").InnerText & "\" & XmlInfo.SelectSingleNode("//item/filename").InnerText & "\_interface\" & EpisodesNode.Attributes.GetNamedItem("key").Value.Substring(0, 2) & "\" & EpisodesNode.Attributes.GetNamedItem("key").Value, VSDString)
+                            CreateDF(XmlInfo.SelectSingleNode("//item/path").InnerText & "\" & XmlInfo.SelectSingleNode("//item/filename").InnerText & "\_interface\" & EpisodesNode.Attributes.GetNamedItem("key").Value.Substring(0, 2) & "\" & EpisodesNode.Attributes.GetNamedItem("key").Value, DuneSettings)
                         Next
                     Catch ex As Exception
                     End Try

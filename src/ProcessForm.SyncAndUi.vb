@@ -27,8 +27,8 @@ Partial Public Class ProcessForm
                 Exit Sub
             End If
 
-            ' dim: cacheMode=HybridDictionary ; destName=string ; centralDir = array ; srcFile = array
-            Dim cacheMode As IDictionary
+            ' dim: dstByName=HybridDictionary ; destName=string ; dstEntries = array ; srcEntries = array
+            Dim dstByName As IDictionary
             Dim destName As String = dstDir.FullName
 
             If Not dstDir.Exists Then
@@ -37,42 +37,42 @@ Partial Public Class ProcessForm
             End If
 
             ' variabilise la liste de fichiers d'un dossier source et la liste de fichiers d'un dossier de destination
-            Dim srcFile As Array = srcDir.GetFileSystemInfos()
-            Dim centralDir As Array = dstDir.GetFileSystemInfos()
+            Dim srcEntries As Array = srcDir.GetFileSystemInfos()
+            Dim dstEntries As Array = dstDir.GetFileSystemInfos()
 
-            ' cacheMode est chargé d'accueillir le contenu de dstDir
-            cacheMode = New HybridDictionary()
+            ' dstByName est chargé d'accueillir le contenu de dstDir
+            dstByName = New HybridDictionary()
 
             Dim srcEnt, dstEnt As FileSystemInfo
 
-            ' Pour chaque entrée dstEnt dans centralDir
-            For Each dstEnt In centralDir
+            ' Pour chaque entrée dstEnt dans dstEntries
+            For Each dstEnt In dstEntries
                 ' Destination entries are keyed by name. Each one matched by the source is removed
                 ' below, so whatever is left after the source loop exists only in the destination
                 ' and gets deleted.
-                cacheMode(dstEnt.Name) = dstEnt
+                dstByName(dstEnt.Name) = dstEnt
             Next
 
-            ' Pour chaque entrée srcEnt dans srcFile
-            For Each srcEnt In srcFile
+            ' Pour chaque entrée srcEnt dans srcEntries
+            For Each srcEnt In srcEntries
 
                 ' Files are copied whatever their name. Subfolders starting with "_" are not
-                ' mirrored, and a destination folder with that name stays in cacheMode, so it is
+                ' mirrored, and a destination folder with that name stays in dstByName, so it is
                 ' deleted below.
                 If TypeOf (srcEnt) Is FileInfo Then
 
                     ' dim: destExists (Boolean) ; destRewrite (Boolean) ; destinEnt (FileSystemInfo) ; differ (integer)
-                    Dim destExits As Boolean = False
+                    Dim destExists As Boolean = False
                     Dim destRewrite As Boolean = False
                     Dim destinEnt As FileSystemInfo = Nothing
                     Dim differ As Integer
 
-                    ' Si cacheMode contient une entrée du même nom que srcEnt
-                    If cacheMode.Contains(srcEnt.Name) Then
+                    ' Si dstByName contient une entrée du même nom que srcEnt
+                    If dstByName.Contains(srcEnt.Name) Then
 
-                        destExits = True
+                        destExists = True
 
-                        destinEnt = cacheMode(srcEnt.Name)
+                        destinEnt = dstByName(srcEnt.Name)
 
                         ' la différence entre la destination et la source, en secondes
                         differ = Fix(destinEnt.LastWriteTimeUtc.Subtract(srcEnt.LastWriteTimeUtc).TotalSeconds)
@@ -83,17 +83,17 @@ Partial Public Class ProcessForm
                             destRewrite = True
                         End If
                         ' on retire toute correspondance
-                        cacheMode.Remove(srcEnt.Name)
+                        dstByName.Remove(srcEnt.Name)
                     End If
 
                     ' si la destination n'existe pas ou si destRewrite est vrai
-                    If Not destExits Or destRewrite Then
+                    If Not destExists Or destRewrite Then
 
                         ' essayer 
                         Try
 
                             ' Overwriting a read-only file fails, so the flag is cleared first.
-                            If destExits AndAlso _
+                            If destExists AndAlso _
                                 (destinEnt.Attributes And FileAttributes.ReadOnly) = FileAttributes.ReadOnly Then
                                 ' on retire l'attribut lecture seule de la destination
                                 destinEnt.Attributes = (destinEnt.Attributes And Not FileAttributes.ReadOnly)
@@ -117,7 +117,7 @@ Partial Public Class ProcessForm
                     SyncInterface(CType(srcEnt, DirectoryInfo), New DirectoryInfo(destName & "\" & srcEnt.Name), Dircount, e)
 
                     ' on retire toute correspondance...
-                    cacheMode.Remove(srcEnt.Name)
+                    dstByName.Remove(srcEnt.Name)
 
 
                 End If
@@ -126,8 +126,8 @@ Partial Public Class ProcessForm
 
             Dim dele As DictionaryEntry
 
-            ' Pour chaque entrée dele restant dans cacheMode 
-            For Each dele In cacheMode
+            ' Pour chaque entrée dele restant dans dstByName 
+            For Each dele In dstByName
 
                 ' implémentation d'un code qui permet de supprimer un fichier en lecture seule au lieu de planter !
                 If TypeOf (dele.Value) Is FileInfo Then

@@ -62,10 +62,10 @@ Public Class SagaForm
             Saga.AppendChild(sort_name)
             Saga.AppendChild(poster)
             Saga.AppendChild(fanart)
-            Dim movie2 As String
-            For Each movie2 In ListBoxMembers.Items
+            Dim memberName As String
+            For Each memberName In ListBoxMembers.Items
                 member = XmlGroups.CreateElement("movie")
-                member.InnerText = movie2
+                member.InnerText = memberName
                 Saga.AppendChild(member)
             Next
         End If
@@ -86,11 +86,11 @@ Public Class SagaForm
 
     Private Sub ListBoxMembers_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ListBoxMembers.MouseDown
 
-        Dim DraggedItem As Integer = ListBoxMembers.IndexFromPoint(e.Location)
-        If DraggedItem <> ListBox.NoMatches Then
+        Dim draggedIndex As Integer = ListBoxMembers.IndexFromPoint(e.Location)
+        If draggedIndex <> ListBox.NoMatches Then
             ' The drag payload is the source index written as text, and DragDrop reads it back
             ' with CInt.
-            ListBoxMembers.DoDragDrop(DraggedItem.ToString(), DragDropEffects.Move)
+            ListBoxMembers.DoDragDrop(draggedIndex.ToString(), DragDropEffects.Move)
         End If
 
     End Sub
@@ -109,16 +109,16 @@ Public Class SagaForm
     Private Sub ListBoxMembers_DragDrop(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles ListBoxMembers.DragDrop
 
         If e.Data.GetDataPresent(DataFormats.Text) AndAlso IsNumeric(e.Data.GetData(DataFormats.Text)) Then
-            Dim data As Integer = CInt(e.Data.GetData(DataFormats.Text))
-            Dim conPosition As Integer = ListBoxMembers.IndexFromPoint(ListBoxMembers.PointToClient(New Point(e.X, e.Y)))
+            Dim sourceIndex As Integer = CInt(e.Data.GetData(DataFormats.Text))
+            Dim targetIndex As Integer = ListBoxMembers.IndexFromPoint(ListBoxMembers.PointToClient(New Point(e.X, e.Y)))
             ' Drops on the empty area below the last item give -1 and are ignored.
-            If conPosition <> ListBox.NoMatches Then
-                Dim pos As Object
+            If targetIndex <> ListBox.NoMatches Then
+                Dim movedItem As Object
                 ' A move is done by removing and then inserting at the target index, so moving
                 ' index 0 onto index 2 turns A,B,C into B,C,A.
-                pos = ListBoxMembers.Items(data)
-                ListBoxMembers.Items.Remove(pos)
-                ListBoxMembers.Items.Insert(conPosition, pos)
+                movedItem = ListBoxMembers.Items(sourceIndex)
+                ListBoxMembers.Items.Remove(movedItem)
+                ListBoxMembers.Items.Insert(targetIndex, movedItem)
             End If
         End If
 
@@ -130,14 +130,14 @@ Public Class SagaForm
             If e.KeyCode = Keys.Delete Then
                 Dim Saga As Xml.XmlNode = XmlGroups.SelectSingleNode("//saga/name[.=""" & SagaToEdit & """]").ParentNode
                 Dim movie As Object
-                Dim movie2 As String
+                Dim memberName As String
                 For Each movie In ListBoxMembers.SelectedItems
-                    movie2 = movie.ToString
+                    memberName = movie.ToString
                     ListBoxMembers.Items.Remove(movie)
                     ' If the removed member supplied the poster, the first remaining member takes
                     ' over. When none remain, Items(0) throws and the poster is cleared to an
                     ' empty Tag.
-                    If PictureBoxPoster.Tag = movie2 Then
+                    If PictureBoxPoster.Tag = memberName Then
                         Try
                             PictureBoxPoster.ImageLocation = My.Settings.Workspace & "\data\" & ListBoxMembers.Items(0) & "\poster.jpg"
                             PictureBoxPoster.Tag = ListBoxMembers.Items(0)
@@ -146,7 +146,7 @@ Public Class SagaForm
                             PictureBoxPoster.Tag = ""
                         End Try
                     End If
-                    If PictureBoxFanart.Tag = movie2 Then
+                    If PictureBoxFanart.Tag = memberName Then
                         Try
                             PictureBoxFanart.ImageLocation = My.Settings.Workspace & "\data\" & ListBoxMembers.Items(0) & "\fanart.jpg"
                             PictureBoxFanart.Tag = ListBoxMembers.Items(0)

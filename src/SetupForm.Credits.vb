@@ -7,7 +7,7 @@ Partial Public Class SetupForm
     Private Sub bgwGetCredits_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bgwGetCredits.DoWork
         'get CP credits:
         Dim Usr, Pwd As String
-        Dim SZXMLDoc = New XmlDocument
+        Dim XmlDoc = New XmlDocument
         ' The account boxes are read on the UI thread by the caller and come in as the argument.
         Try
             If e.Argument(0) = "" And e.Argument(1) = "" Then
@@ -18,8 +18,8 @@ Partial Public Class SetupForm
                 Pwd = e.Argument(1)
             End If
             EncodeCredentials(Usr, Pwd)
-            SZXMLDoc.Load("http://passion-xbmc.org/scraper/API/1/User.GetInfos/" & base64_UserName & "/" & sha1_Password & "/fr/XML/YOUR_API_KEY")
-            CPCredits = CInt(Val(SZXMLDoc.SelectSingleNode("//quota").InnerText))
+            XmlDoc.Load("http://passion-xbmc.org/scraper/API/1/User.GetInfos/" & base64_UserName & "/" & sha1_Password & "/fr/XML/YOUR_API_KEY")
+            CPCredits = CInt(Val(XmlDoc.SelectSingleNode("//quota").InnerText))
             CPError = False
         Catch ex As Exception
             CPCredits = 0

@@ -603,11 +603,11 @@ Partial Public Class SetupForm
             s = CInt(e.Data.GetData(DataFormats.Text))
             Dim d As Integer = ListBoxShortcuts.IndexFromPoint(ListBoxShortcuts.PointToClient((New Point(e.X, e.Y))))
             If d <> ListBox.NoMatches Then
-                Dim i As Object = ListBoxShortcuts.Items.Item(s)
-                ListBoxShortcuts.Items.Remove(i)
+                Dim movedItem As Object = ListBoxShortcuts.Items.Item(s)
+                ListBoxShortcuts.Items.Remove(movedItem)
                 ' d was measured before the removal. Example: dropping item 0 of A, B, C, D onto
                 ' index 2 first gives B, C, D, then inserting at 2 gives B, C, A, D.
-                ListBoxShortcuts.Items.Insert(d, i)
+                ListBoxShortcuts.Items.Insert(d, movedItem)
             End If
         End If
     End Sub

@@ -103,13 +103,13 @@ Partial Public Class SetupForm
             ' Charger la liste des Raccourcis
             ListBoxShortcuts.Items.Clear()
             Shortcuts.Load(My.Settings.Workspace & "\shortcuts.xml")
-            For Each Shrtct As XmlNode In Shortcuts.SelectNodes("//shortcut")
+            For Each ShortcutNode As XmlNode In Shortcuts.SelectNodes("//shortcut")
                 Shortcut = New MainModule.Shortcut
-                Shortcut.Name = Shrtct.InnerText
-                Shortcut.Type = CType(Shrtct.Attributes.GetNamedItem("type").Value, Int16)
+                Shortcut.Name = ShortcutNode.InnerText
+                Shortcut.Type = CType(ShortcutNode.Attributes.GetNamedItem("type").Value, Int16)
                 ' The path attribute exists only for type 2. SaveShortcuts writes it under the
                 ' same rule.
-                If Shortcut.Type = 2 Then Shortcut.Path = Shrtct.Attributes.GetNamedItem("path").Value
+                If Shortcut.Type = 2 Then Shortcut.Path = ShortcutNode.Attributes.GetNamedItem("path").Value
                 ListBoxShortcuts.Items.Add(Shortcut)
             Next
         Catch ex As Exception
@@ -120,19 +120,19 @@ Partial Public Class SetupForm
     ''' Save shortcuts.xml
     ''' </summary>
     Private Sub SaveShortcuts()
-        Dim Shrtct As XmlNode
+        Dim ShortcutNode As XmlNode
         ' The file is rebuilt from the list, so the saved order follows the list.
         Shortcuts.LoadXml("<?xml version='1.0' encoding='utf-8'?><shortcuts></shortcuts>")
         For Each Shortcut As MainModule.Shortcut In ListBoxShortcuts.Items
-            Shrtct = Shortcuts.CreateNode(XmlNodeType.Element, "shortcut", "")
-            Shrtct.InnerText = Shortcut.Name
-            Shrtct.Attributes.Append(Shortcuts.CreateAttribute("type"))
-            Shrtct.Attributes.GetNamedItem("type").Value = CType(Shortcut.Type, String)
+            ShortcutNode = Shortcuts.CreateNode(XmlNodeType.Element, "shortcut", "")
+            ShortcutNode.InnerText = Shortcut.Name
+            ShortcutNode.Attributes.Append(Shortcuts.CreateAttribute("type"))
+            ShortcutNode.Attributes.GetNamedItem("type").Value = CType(Shortcut.Type, String)
             If Shortcut.Type = 2 Then
-                Shrtct.Attributes.Append(Shortcuts.CreateAttribute("path"))
-                Shrtct.Attributes.GetNamedItem("path").Value = Shortcut.Path
+                ShortcutNode.Attributes.Append(Shortcuts.CreateAttribute("path"))
+                ShortcutNode.Attributes.GetNamedItem("path").Value = Shortcut.Path
             End If
-            Shortcuts.DocumentElement.AppendChild(Shrtct)
+            Shortcuts.DocumentElement.AppendChild(ShortcutNode)
         Next
         Shortcuts.Save(My.Settings.Workspace & "\shortcuts.xml")
     End Sub
