@@ -2,7 +2,8 @@
 ' src/MainForm.Menus.vb: Process.Start("explorer.exe", folder) for "Open the data folder" and "Open the
 ' media folder", where folder is a Windows-style path such as <workspace>\data\<filename>.
 ' It only reports which folder it was asked to open: one line "explorer: open <folder>" on standard
-' output, and the same line appended to the file named by EXPLORER_LOG when that is set. Exit code 0.
+' output, which the launcher "explorer.exe" beside this file also appends to the file named by
+' EXPLORER_LOG when that is set. Exit code 0.
 '
 ' What arrives: Mono 6.8's Process.Start (UseShellExecute) glues "explorer.exe" and the argument
 ' string into one command line and splits it like a shell (g_shell_parse_argv) before exec. The
@@ -18,14 +19,6 @@ Module Program
         Using stdout As New StreamWriter(Console.OpenStandardOutput(), utf8)
             stdout.Write(line & vbLf)
         End Using
-        Dim logFile As String = Environment.GetEnvironmentVariable("EXPLORER_LOG")
-        If Not String.IsNullOrEmpty(logFile) Then
-            Try
-                File.AppendAllText(logFile, line & vbLf, utf8)
-            Catch ex As Exception
-                Console.Error.WriteLine("explorer: cannot write " & logFile & ": " & ex.Message)
-            End Try
-        End If
         Return 0
     End Function
 
